@@ -49,7 +49,7 @@ Friend Class frmSetupFirm
             Dim cfg_file As String
             cfg_file = My.Application.Info.DirectoryPath & "\acremote.cfg"
             Using SR As StreamReader = File.OpenText(cfg_file)
-                gDirectory = SR.ReadLine
+                Dim gDirectory As String = SR.ReadLine
                 ' Drops the "RAS Folder=" prefix by length: "RAS Folder=c:\remote" is 20
                 ' characters, less 11 leaves "c:\remote".
                 RASFolderField.Text = Microsoft.VisualBasic.Right(gDirectory, Len(gDirectory) - Len("RAS Folder="))

@@ -608,7 +608,7 @@ Partial Class mainFormClient
     End Sub
 
     'MODIFIED for new SYNC, after pull or push
-    Private Sub AxRAClient1_Progress(ByVal sender As System.Object, ByVal e As AxSyncClientLib._IRAClientEvents_ProgressEvent)
+    Private Sub AxRAClient1_Progress(ByVal sender As System.Object, ByVal e As AxSyncClientLib._IRAClientEvents_ProgressEvent) Handles AxRAClient1.Progress
         Dim stateStr As String
 
         ' State 7 has no name here, so it is logged as Unknown.

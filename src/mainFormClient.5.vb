@@ -146,7 +146,7 @@ Partial Class mainFormClient
 									
 	End Sub
 	
-	Private Sub tv_BeforeExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles tvAll.BeforeExpand, tvMyDocuments.BeforeExpand
+	Private Sub tv_BeforeExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles tvAll.BeforeExpand, tvMyDocuments.BeforeExpand, tvFavorites.BeforeExpand
 
     	' FirstOrDefault on Boolean gives False when no drive name equals the node's ImageKey,
     	' which is the case for non-drive nodes.
@@ -173,7 +173,7 @@ Partial Class mainFormClient
 	
     End Sub
 	
-	Private Sub tv_AfterCollapse(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvAll.AfterCollapse, tvMyDocuments.AfterCollapse
+	Private Sub tv_AfterCollapse(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvAll.AfterCollapse, tvMyDocuments.AfterCollapse, tvFavorites.AfterCollapse
 
         ' Children are dropped on collapse and a placeholder is left so the expand glyph remains.
         ' The next expand then rebuilds the contents from disk.
@@ -182,7 +182,7 @@ Partial Class mainFormClient
 
     End Sub
 	
-	Private Sub btnSelect_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub btnSelect_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSelect.Click
 
         'Obtain the treenode that is currently selected
         Dim currentTreeNode As TreeNode
@@ -195,7 +195,7 @@ Partial Class mainFormClient
 
 	End Sub
 
-    Private Sub btnFavorites_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnFavorites_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnFavorites.Click
 		
 		' Exactly one panel is expanded at a time, and tvSelected follows it because
 		' btnSelect_Click reads it.
@@ -215,7 +215,7 @@ Partial Class mainFormClient
 		
 	End Sub
 
-    Private Sub btnAll_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub btnAll_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnAll.Click
 
 		If panAll.Height = 449 Then
 			panAll.Height = 25
@@ -237,13 +237,13 @@ Partial Class mainFormClient
         lvSecureSend.Items.Clear()
     End Sub
 	
-	Private Sub btnClear_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub btnClear_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnClear.Click
 
 		ClearSecureSendFolder()
 	
 	End Sub
 	
-	Private Sub btnDelete_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub btnDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnDelete.Click
 
 		Try
 			For Each itm As ListViewItem In lvSecureSend.SelectedItems
@@ -255,7 +255,7 @@ Partial Class mainFormClient
 		
 	End Sub
 
-    Private Sub btnSecureSend_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub btnSecureSend_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSecureSend.Click
 		ClearMessageBox()
 		SendFiles()
 	End Sub
@@ -518,7 +518,7 @@ Partial Class mainFormClient
         Return fullTarget.StartsWith(fullBase, StringComparison.OrdinalIgnoreCase)
     End Function
 
-    Private Sub tv_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles tvAll.DoubleClick, tvMyDocuments.DoubleClick
+    Private Sub tv_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles tvAll.DoubleClick, tvMyDocuments.DoubleClick, tvFavorites.DoubleClick
 
 		Try
 
@@ -536,11 +536,11 @@ Partial Class mainFormClient
 
     End Sub
 	
-	Private Sub btnTransferReview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)		
+	Private Sub btnTransferReview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTransferReview.Click
 		SRD()
 	End Sub
 	
-	Private Sub btnTransferMyData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub btnTransferMyData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTransferMyData.Click
 		
 		If NoClick = 1 Then
 			MyMessageBox.ShowBox("You can not use this utility" & vbLf & "while a transfer is in progress")
@@ -550,19 +550,19 @@ Partial Class mainFormClient
 		
 	End Sub
 
-    Private Sub btnTransferWorking_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnTransferWorking_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTransferWorking.Click
 
         SWD()
 
     End Sub
 	
-	Private Sub btnTransferRetrieve_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub btnTransferRetrieve_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTransferRetrieve.Click
 		
 		RWD()
 		
 	End Sub
 	
-	Private Sub btnDesktopSplashtop_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub btnDesktopSplashtop_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnDesktopSplashtop.Click
 
 		Try
 			'ensure splashtop is not running before starting it
@@ -575,7 +575,7 @@ Partial Class mainFormClient
 		
 	End Sub
 	
-	Private Sub btnDesktopNetviewer_Click (ByVal sender As Object,ByVal e As EventArgs)	
+	Private Sub btnDesktopNetviewer_Click (ByVal sender As Object,ByVal e As EventArgs) Handles btnDesktopNetviewer.Click
         RunThisWithArgs("nvClient.exe", "/eist:clientid:"+ gUser)
 	End Sub
 
@@ -583,11 +583,11 @@ Partial Class mainFormClient
 		RunThis("STPrinter.exe")
 	End Sub
 	
-	Private Sub btnSupportTicket_Click(ByVal sender As Object, ByVal e As EventArgs)		
+	Private Sub btnSupportTicket_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSupportTicket.Click
 		OpenWebPage ("https://clients.selrinix.example/ClientsAndFirms/Clients/OpenTicket/" & gUser)
 	End Sub
 	
-	Private Sub btnSupportDiagsLogs_Click(ByVal sender As Object, ByVal e As EventArgs) 
+	Private Sub btnSupportDiagsLogs_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSupportDiagsLogs.Click
 		Try
 			If File.Exists (My.Application.Info.DirectoryPath & "\ClientTool.log") Then
 				' The flag is set before each send and polled until cleared. If an exception
@@ -617,7 +617,7 @@ Partial Class mainFormClient
 	End Sub
 	
 	
-	Private Sub btnSupportTransferPort_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub btnSupportTransferPort_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSupportTransferPort.Click
 		if GlobalFunctions.TestPort ("rsync.selrinix.example","9000")=True Then
 			MyMessageBox.ShowBox("Connectivity to Transfer service is successful")
 		Else
@@ -625,7 +625,7 @@ Partial Class mainFormClient
 		End If
 	End Sub
 	
-	Private Sub btnSupportHostingPort_Click(ByVal sender As Object, ByVal e As EventArgs) 
+	Private Sub btnSupportHostingPort_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSupportHostingPort.Click
 		if GlobalFunctions.TestPort ("hosting2.selrinix.example","443")=True Then
 			MyMessageBox.ShowBox("Connectivity to Hosting service is successful")
 		Else
@@ -633,7 +633,7 @@ Partial Class mainFormClient
 		End If
 	End Sub
 	
-	Private Sub btnSupportSecureSendPort_Click(ByVal sender As Object, ByVal e As EventArgs) 
+	Private Sub btnSupportSecureSendPort_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSupportSecureSendPort.Click
 		If GlobalFunctions.TestPort ("ssapi.selrinix.example","443")=True Then
 			MyMessageBox.ShowBox("Connectivity to Secure Send service is successful")
 		Else
@@ -641,7 +641,7 @@ Partial Class mainFormClient
 		End If
 	End Sub
 	
-	Private Sub btnSupportSpeedTest_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub btnSupportSpeedTest_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSupportSpeedTest.Click
 		OpenWebPage ("https://www.speedtest.net")
 	End Sub
 	

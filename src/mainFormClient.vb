@@ -13,7 +13,7 @@ Partial Friend Class mainFormClient
     ''' </summary>
     Public ToolTip1 As System.Windows.Forms.ToolTip
     Friend WithEvents AxRAClient1 As AxSyncClientLib.AxRAClient
-    Friend WithEvents RASLogo As PictureBox
+    Friend WithEvents LORVIROLogo As PictureBox
     Friend WithEvents chName As ColumnHeader
     Friend WithEvents chSize As ColumnHeader
     Friend WithEvents chModified As ColumnHeader
@@ -23,7 +23,7 @@ Partial Friend Class mainFormClient
     Friend WithEvents btnClear As Button
     Friend WithEvents btnSecureSend As Button
     Friend WithEvents imgGlobalList As ImageList
-    Friend WithEvents tabGlobalRASControl As RASClientTool.RASTabControl
+    Friend WithEvents tabGlobalLORVIROControl As LORVIROClientTool.LORVIROTabControl
     Friend WithEvents tabGlobalTransfer As TabPage
     Friend WithEvents gbTransferRetrieve As Panel
     Friend WithEvents txtTransferRetrieve As Label

@@ -58,7 +58,7 @@ Partial Friend Class mainFormFirm
         End Try
 
     End Sub
-    Private Sub mainFormFirm_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub mainFormFirm_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 
         If Not Directory.Exists(RASFolder) Then
             MyMessageBox.ShowBox("RAS Folder Does Not Exist")

@@ -46,7 +46,7 @@ Partial Friend Class mainFormFirm
     End Sub
 
 
-    Private Sub AxRAClient1_Progress(sender As Object, e As _IRAClientEvents_ProgressEvent)
+    Private Sub AxRAClient1_Progress(sender As Object, e As _IRAClientEvents_ProgressEvent) Handles AxRAClient1.Progress
         Dim state As String
         Select Case e.state
             Case SyncClientLib.State.stComplete
@@ -200,7 +200,7 @@ Partial Friend Class mainFormFirm
         'change the cursor back to normal'
         Cursor.Current = Cursors.Default
     End Sub
-    Private Sub btnRefresh_Click(sender As Object, e As EventArgs)
+    Private Sub btnRefresh_Click(sender As Object, e As EventArgs) Handles btnRefresh.Click
         If (Me.SS_LoggedIn) Then
             RefreshClients()
         End If
@@ -307,7 +307,7 @@ Partial Friend Class mainFormFirm
         Return fullTarget.StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
     End Function
 
-    Private Sub btnDownload_Click(sender As Object, e As EventArgs)
+    Private Sub btnDownload_Click(sender As Object, e As EventArgs) Handles btnDownload.Click
         If (cboClients.Text <> "Select a Pending Client ...") And (cboClients.Items.Count > 0) Then
             ClearMessageBox()
             ReceiveFiles()
@@ -456,7 +456,7 @@ Partial Friend Class mainFormFirm
         End Try
     End Sub
 
-    Private Sub btnTransferRetrieveData_Click(sender As Object, e As EventArgs)
+    Private Sub btnTransferRetrieveData_Click(sender As Object, e As EventArgs) Handles btnTransferRetrieveData.Click
 
         If username.Text = "" Then
             MyMessageBox.ShowBox("Please enter a client ID")
@@ -477,11 +477,11 @@ Partial Friend Class mainFormFirm
         End If
     End Sub
 
-    Private Sub btnTransferExploreFolders_Click(sender As Object, e As EventArgs)
+    Private Sub btnTransferExploreFolders_Click(sender As Object, e As EventArgs) Handles btnTransferExploreFolders.Click
         RunThis(RASFolder)
     End Sub
 
-    Private Sub btnTransferSendToClient_Click(sender As Object, e As EventArgs)
+    Private Sub btnTransferSendToClient_Click(sender As Object, e As EventArgs) Handles btnTransferSendToClient.Click
 
         If username.Text = "" Then
             MyMessageBox.ShowBox("Please enter a client ID")
@@ -502,7 +502,7 @@ Partial Friend Class mainFormFirm
         End If
     End Sub
 
-    Private Sub btnTransferSendToOffice_Click(sender As Object, e As EventArgs)
+    Private Sub btnTransferSendToOffice_Click(sender As Object, e As EventArgs) Handles btnTransferSendToOffice.Click
 
         If username.Text = "" Then
             MyMessageBox.ShowBox("Please enter a client ID")
@@ -524,7 +524,7 @@ Partial Friend Class mainFormFirm
     End Sub
 
 
-    Private Sub btnSupportTicket_Click(sender As Object, e As EventArgs)
+    Private Sub btnSupportTicket_Click(sender As Object, e As EventArgs) Handles btnSupportTicket.Click
         If RASAPI_LoggedIn Then
             Process.Start("https://firms.portal.example/ClientsAndFirms/Firms/LoginPage/" + _strUsername + "/" + _strPassword + "/OpenTicket")
         Else
@@ -532,7 +532,7 @@ Partial Friend Class mainFormFirm
         End If
     End Sub
 
-    Private Sub btnSupportSpeedTest_Click(sender As Object, e As EventArgs)
+    Private Sub btnSupportSpeedTest_Click(sender As Object, e As EventArgs) Handles btnSupportSpeedTest.Click
         OpenWebPage("https://www.speedtest.net")
     End Sub
 

@@ -1,5 +1,5 @@
 Imports System.IO
-Imports LORVIROLibrary
+Imports RASLibrary
 
 Partial Class mainFormFirm
     Inherits System.Windows.Forms.Form
@@ -10,17 +10,17 @@ Partial Class mainFormFirm
     Public WithEvents Instructions As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents lblClientID As System.Windows.Forms.Label
     Public WithEvents lblClientPwd As System.Windows.Forms.Label
-    Private WithEvents tabGlobalLORVIROControl As LORVIROClientTool.LORVIROTabControl
+    Private WithEvents tabGlobalRASControl As LORVIROClientTool.LORVIROTabControl
     Private WithEvents txtSupportTicket As Label
     Private WithEvents btnSupportTicket As Button
     Private WithEvents tabGlobalDesktopSharing As TabPage
-    Private WithEvents txtLORVIROMgmt As Label
-    Private WithEvents btnLORVIROMgmt As Button
+    Private WithEvents txtRASMgmt As Label
+    Private WithEvents btnRASMgmt As Button
 
     'Variables needed throughout module for lists returned from ClientRetrieves() and ClientSends() API call
 
 #Region "LORVIRO Menu"
-    Private Sub btnSupportDiagsLogs_Click(sender As Object, e As EventArgs)
+    Private Sub btnSupportDiagsLogs_Click(sender As Object, e As EventArgs) Handles btnSupportDiagsLogs.Click
         Dim AppPath As String = My.Application.Info.DirectoryPath
 
         If username.Text = "" Then
@@ -72,7 +72,7 @@ Partial Class mainFormFirm
         End Try
     End Sub
 
-    Private Sub btnSupportTransferPort_Click(sender As Object, e As EventArgs)
+    Private Sub btnSupportTransferPort_Click(sender As Object, e As EventArgs) Handles btnSupportTransferPort.Click
 
         If TestPort("rsync.service.example", "9000") = True Then
             MyMessageBox.ShowBox("Connectivity to Transfer service is successful")
@@ -81,7 +81,7 @@ Partial Class mainFormFirm
         End If
     End Sub
 
-    Private Sub btnSupportSecureSendPort_Click(sender As Object, e As EventArgs)
+    Private Sub btnSupportSecureSendPort_Click(sender As Object, e As EventArgs) Handles btnSupportSecureSendPort.Click
 
         If TestPort("ssapi.service.example", "443") = True Then
             MyMessageBox.ShowBox("Connectivity to Secure Send service is successful")
@@ -90,7 +90,7 @@ Partial Class mainFormFirm
         End If
     End Sub
 
-    Private Sub btnSupportHostingPort_Click(sender As Object, e As EventArgs)
+    Private Sub btnSupportHostingPort_Click(sender As Object, e As EventArgs) Handles btnSupportHostingPort.Click
 
         If TestPort("hosting2.service.example", "443") = True Then
             MyMessageBox.ShowBox("Connectivity to Hosting service is successful")
@@ -99,7 +99,7 @@ Partial Class mainFormFirm
         End If
     End Sub
 
-    Private Sub btnLORVIROMgmt_Click(sender As Object, e As EventArgs)
+    Private Sub btnLORVIROMgmt_Click(sender As Object, e As EventArgs) Handles btnRASMgmt.Click
 
         If RASAPI_LoggedIn Then
             Process.Start("https://firms.service.example/ClientsAndFirms/Firms/LoginPage/" + _strUsername + "/" + _strPassword + "/Home")
@@ -108,7 +108,7 @@ Partial Class mainFormFirm
         End If
     End Sub
 
-    Private Sub btnSplashtop_Click(eventSender As Object, eventArgs As EventArgs)
+    Private Sub btnSplashtop_Click(eventSender As Object, eventArgs As EventArgs) Handles btnSplashtop.Click
 
         ' Runs the installed client from its fixed path when present. Otherwise it runs the
         ' installer by a path relative to the current directory.
@@ -119,31 +119,31 @@ Partial Class mainFormFirm
         End If
     End Sub
 
-    Private Sub btnNV_Click(sender As Object, e As EventArgs)
+    Private Sub btnNV_Click(sender As Object, e As EventArgs) Handles btnNV.Click
         RunThis("netviewerB_o2o$vtnr=26837.exe")
     End Sub
 
-    Private Sub btnSplashClient_Click(sender As Object, e As EventArgs)
+    Private Sub btnSplashClient_Click(sender As Object, e As EventArgs) Handles btnSplashClient.Click
         RunThisWithArgs("SplashtopSOS.exe", "/s /i")
     End Sub
 
-    Private Sub btnNVClient_Click(sender As Object, e As EventArgs)
+    Private Sub btnNVClient_Click(sender As Object, e As EventArgs) Handles btnNVClient.Click
         RunThis("nvClient.exe")
     End Sub
 
-    Public Sub Explore_Temp_Folder_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub Explore_Temp_Folder_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Explore_Temp_Folder.Click
         RunThis(TempFolder)
     End Sub
 
-    Public Sub Explore_Tool_Folder_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub Explore_Tool_Folder_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Explore_Tool_Folder.Click
         RunThis(My.Application.Info.DirectoryPath)
     End Sub
 
-    Public Sub Instructions_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub Instructions_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Instructions.Click
         OpenWebPage("https://www.service.example/HomePage/FirmTool")
     End Sub
 
-    Public Sub Reconfigure_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub Reconfigure_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Reconfigure.Click
 
         ' Setup is blocked while NoClick is nonzero, which the message treats as a transfer in
         ' progress.
@@ -154,7 +154,7 @@ Partial Class mainFormFirm
         End If
     End Sub
 
-    Public Sub Remove_Encrypted_Passwords_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub Remove_Encrypted_Passwords_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Remove_Encrypted_Passwords.Click
 
         ' up.txt is a relative path, so it resolves against the current directory, not the tool
         ' folder. File.Delete does not throw when the file is missing.
@@ -164,15 +164,15 @@ Partial Class mainFormFirm
 
     End Sub
 
-    Public Sub TaskMgr_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub TaskMgr_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TaskMgr.Click
         RunThis("taskmgr.exe")
     End Sub
 
-    Public Sub Tool_Version_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub Tool_Version_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Tool_Version.Click
         MyMessageBox.ShowBox("Build: " + BuildDate + vbLf + "Compile Date: " + CompileDate)
     End Sub
 
-    Public Sub Update_Renamed_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Public Sub Update_Renamed_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Update_Renamed.Click
         OpenWebPage("https://www.service.example/downloadfiles/SyncFirmSetup.exe")
     End Sub
 
@@ -235,13 +235,13 @@ Partial Class mainFormFirm
         Cursor.Current = Cursors.Default
     End Sub
 
-    Private Sub btnRefreshcbRetrieves_Click(sender As Object, e As EventArgs)
+    Private Sub btnRefreshcbRetrieves_Click(sender As Object, e As EventArgs) Handles btnRefreshcbRetrieves.Click
         If RASAPI_LoggedIn Then
             RefreshcbRetrieves()
         End If
     End Sub
 
-    Private Sub cbRetrieves_Change(sender As Object, e As EventArgs)
+    Private Sub cbRetrieves_Change(sender As Object, e As EventArgs) Handles cbRetrieves.SelectedIndexChanged
 
         Dim RetrieveSelection As String = cbRetrieves.SelectedItem.ToString
 
@@ -256,7 +256,7 @@ Partial Class mainFormFirm
     End Sub
 
     Private Sub btnTransferExploreFolders2_Click(sender As Object, e As EventArgs) Handles btnTransferExploreFolders2.Click
-        RunThis(LORVIROFolder + "\documents")
+        RunThis(RASFolder + "\documents")
     End Sub
 
     ''' <summary>
@@ -358,13 +358,13 @@ Partial Class mainFormFirm
 
     End Sub
 
-    Private Sub btnRefreshcbSends_Click(sender As Object, e As EventArgs)
+    Private Sub btnRefreshcbSends_Click(sender As Object, e As EventArgs) Handles btnRefreshcbSends.Click
         If RASAPI_LoggedIn Then
             RefreshcbSends()
         End If
     End Sub
 
-    Private Sub cbSends_Change(sender As Object, e As EventArgs)
+    Private Sub cbSends_Change(sender As Object, e As EventArgs) Handles cbSends.SelectedIndexChanged
 
         Dim SendSelection As String = cbSends.SelectedItem.ToString
 
@@ -384,28 +384,28 @@ Partial Class mainFormFirm
             Firm_Login()
         Else
             ' Depends on tab order; index 2 must stay the tab that holds the login entry.
-            tabGlobalLORVIROControl.SelectedIndex = 2
+            tabGlobalRASControl.SelectedIndex = 2
         End If
     End Sub
 
-    Private Sub btnLogin_Click(sender As Object, e As EventArgs)
+    Private Sub btnLogin_Click(sender As Object, e As EventArgs) Handles btnLogin.Click
         FirmLogin.ShowForm()
     End Sub
-    Private Sub ShowFullStatusBox(sender As Object, e As EventArgs)
+    Private Sub ShowFullStatusBox(sender As Object, e As EventArgs) Handles statusBox.DoubleClick
         ShowAllStatusBox.ShowBox(statusBox.Text)
     End Sub
 #End Region
 #Region "Secure Send"
     Private Sub HostedToolStripDown()
         Instructions.Visible = False
-        btnLORVIROMgmt.Visible = False
-        txtLORVIROMgmt.Visible = False
+        btnRASMgmt.Visible = False
+        txtRASMgmt.Visible = False
         btnSupportTicket.Visible = False
         txtSupportTicket.Visible = False
         tabGlobalDesktopSharing.Visible = False
         ' Setting Visible on a TabPage does not hide its tab header, so the page is also removed
         ' from the tab control.
-        tabGlobalLORVIROControl.Controls.Remove(tabGlobalDesktopSharing)
+        tabGlobalRASControl.Controls.Remove(tabGlobalDesktopSharing)
         TaskMgr.Visible = False
         Explore_Tool_Folder.Visible = False
         Update_Renamed.Visible = False

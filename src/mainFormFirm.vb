@@ -1,4 +1,4 @@
-Imports LORVIROLibrary
+Imports RASLibrary
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 Imports System.Security.Cryptography
@@ -66,7 +66,7 @@ Partial Friend Class mainFormFirm
     Friend WithEvents txtDesktopNetviewer As Label
     Friend WithEvents gbDesktopSplashtop As Panel
     Friend WithEvents txtDesktopSplashtop As Label
-    Friend WithEvents gbLORVIROMgmt As Panel
+    Friend WithEvents gbRASMgmt As Panel
     Friend WithEvents btnRefreshcbRetrieves As Button
     Friend WithEvents btnRefreshcbSends As Button
     Friend WithEvents btnLogin As Button
@@ -75,7 +75,7 @@ Partial Friend Class mainFormFirm
     ''' below are Labels in the same way.
     ''' </summary>
     Friend WithEvents TextBox1 As Label
-    Friend WithEvents LORVIROLogo As PictureBox
+    Friend WithEvents RASLogo As PictureBox
     Friend WithEvents lblFileProgress As Label
     Friend WithEvents gbSupportSpeedTest As Panel
     Friend WithEvents TextBox3 As Label
@@ -95,16 +95,16 @@ Partial Friend Class mainFormFirm
     Dim RASAPI_LoggedIn As Boolean
     Dim SS_LoggedIn As Boolean
     ''' <summary>
-    ''' The three lists below have no initializer and are Nothing until assigned, so calling Add or
-    ''' For Each on them before that throws NullReferenceException.
+    ''' The two client lists start empty, because Load selects item 0 of cbRetrieves and cbSends
+    ''' before any login and their change handlers walk them; FullClientList is Nothing until assigned.
     ''' </summary>
-    Dim RetrieveList As List(Of Class1.clientData)
-    Dim SendList As List(Of Class1.clientData)
+    Dim RetrieveList As New List(Of Class1.clientData)
+    Dim SendList As New List(Of Class1.clientData)
     Dim FullClientList As List(Of Client)
     Dim SRusername As String
 
-    Dim TempFolder As String
-    Dim DiagsHeader As List(Of String)
+    Dim TempFolder As String = Environ("TEMP") + "\FileSyncClient"
+    Dim DiagsHeader As New List(Of String)
     ''' <summary>
     ''' Starts as False until code sets it.
     ''' </summary>

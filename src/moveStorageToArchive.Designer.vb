@@ -1,0 +1,27 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class moveStorageToArchive
+#Region "Windows Form Designer generated code "
+	<System.Diagnostics.DebuggerNonUserCode()> Public Sub New()
+		MyBase.New()
+		'This call is required by the Windows Form Designer.
+		InitializeComponent()
+	End Sub
+	'NOTE: The following procedure is required by the Windows Form Designer
+	'It can be modified using the Windows Form Designer.
+	'Do not modify it using the code editor.
+	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.SuspendLayout()
+        Me.lblFrom.Text = "Storage"
+        Me.lblTo.Text = "Archive"
+        Me.btnMoveTo.Text = "Archive >>"
+        Me.btnMoveBack.Visible = False
+        '
+        'moveStorageToArchive
+        '
+        Me.Name = "moveStorageToArchive"
+        Me.Text = "Storage to Archive"
+        Me.ResumeLayout(False)
+
+    End Sub
+#End Region 
+End Class
