@@ -44,8 +44,9 @@ Public Module Ui
 End Module
 
 ''' <summary>
-''' Each test starts from a clean machine: no config, no open window, empty storage and flags, a fresh
-''' user profile, temp folder and working folder. The API stand-in runs once for all tests.
+''' Each test starts from a clean machine: no config, logs or saved login beside the exe (the current
+''' folder, as when the tool is started from its folder), no open window, empty storage and flags, a fresh
+''' user profile and temp folder. The API stand-in runs once for all tests.
 ''' </summary>
 Public MustInherit Class ToolTest
     Protected Shared ReadOnly AppDir As String = Global.TransferTool.My.MyProject.Application.Info.DirectoryPath
@@ -72,7 +73,7 @@ Public MustInherit Class ToolTest
         For Each d As String In Directory.GetDirectories(Storage)
             Directory.Delete(d, True)
         Next
-        For Each f As String In Directory.GetFiles(Storage).Concat(Directory.GetFiles(AppDir, "*.cfg"))
+        For Each f As String In Directory.GetFiles(Storage).Concat({"*.cfg", "*.log", "up.txt", "folders.txt"}.SelectMany(Function(p) Directory.GetFiles(AppDir, p)))
             File.Delete(f)
         Next
         Dim root As String = Path.Combine(Storage, "run", Guid.NewGuid().ToString("N").Substring(0, 8))
@@ -80,7 +81,7 @@ Public MustInherit Class ToolTest
         Work = Directory.CreateDirectory(Path.Combine(root, "work")).FullName
         Environment.SetEnvironmentVariable("USERPROFILE", Home)
         Environment.SetEnvironmentVariable("TEMP", Directory.CreateDirectory(Path.Combine(root, "temp")).FullName)
-        Environment.CurrentDirectory = Work
+        Environment.CurrentDirectory = AppDir
     End Sub
 
     Private Shared Sub StartStandIns()
