@@ -71,7 +71,7 @@ Public Class ClientTransferTests
     Public Sub RetrieveDataPullsWhatTheFirmSentAndFlagsClientFrom()
         Ui.Run(Sub()
                    Dim client As mainFormClient = StartClient({})
-                   FirmPush(MakeFiles(Path.Combine(Work, "firm"), {"books.qbw", "report.pdf"}))
+                   Push("FSTC", MakeFiles(Path.Combine(Work, "firm"), {"books.qbw", "report.pdf"}))
                    SetFlag("FirmTo", 1)
                    client.password.Text = "alpha1"
                    Click(client, "btnTransferRetrieve")
@@ -199,7 +199,7 @@ Public Class ClientTransferTests
     Public Sub RetrieveOfASendOnlyBatchFlagsFirmFrom()
         Ui.Run(Sub()
                    Dim client As mainFormClient = StartClient({})
-                   FirmPush(MakeFiles(Path.Combine(Work, "firm"), {"books.qbw"}))
+                   Push("FSTC", MakeFiles(Path.Combine(Work, "firm"), {"books.qbw"}))
                    SetFlag("FirmTo", 1) : SetFlag("FirmSendOnly", 1)
                    client.password.Text = "alpha1"
                    Click(client, "btnTransferRetrieve")
@@ -388,15 +388,6 @@ Public Class ClientTransferTests
         Next
         Return Nothing
     End Function
-
-    ' The firm's side of a transfer: the sync control pushes the firm's work folder to the client ("FSTC").
-    Private Shared Sub FirmPush(folder As String)
-        Dim done As Boolean = False
-        Dim firm As New AxSyncClientLib.AxRAClient With {.Username = "1001", .Password = "alpha1", .SyncDirectory = folder, .PullDirectory = folder}
-        AddHandler firm.Progress, Sub(s, e) done = done OrElse e.state = SyncClientLib.State.stComplete
-        firm.Push("FSTC")
-        Assert.True(WaitFor(Function() done))
-    End Sub
 
     ' The firm's side of Secure Send: log in as the firm and upload one document for client 1001.
     Private Sub FirmUpload(name As String)

@@ -22,14 +22,6 @@ Public Class FirmTests
         Click(dialog, "btnLogin")
     End Sub
 
-    Private Sub ClientPush(source As String, ParamArray files As String())
-        Dim client As New AxSyncClientLib.AxRAClient With {.Username = "1001", .Password = "alpha1"}
-        client.SyncDirectory = MakeFiles(Path.Combine(Work, "client-" & source), files)
-        client.Push(source)
-        Application.DoEvents()
-        client.Dispose()
-    End Sub
-
     Private Shared Sub Transfer(firm As mainFormFirm, button As String, Optional id As String = "1001", Optional password As String = "alpha1")
         firm.username.Text = id
         firm.password.Text = password

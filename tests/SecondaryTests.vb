@@ -10,16 +10,6 @@ Public Class SecondaryTests
         Return main
     End Function
 
-    Private Sub ClientPush(source As String, ParamArray files As String())
-        Using sync As New AxSyncClientLib.AxRAClient With {.Username = "1001", .Password = "alpha1", .FileFilters = "*",
-                .SyncDirectory = MakeFiles(Path.Combine(Work, "client-" & source), files)}
-            Dim done As Boolean = False
-            AddHandler sync.Progress, Sub(s, e) done = done OrElse e.state = SyncClientLib.State.stComplete
-            sync.Push(source)
-            Assert.True(WaitFor(Function() done))
-        End Using
-    End Sub
-
     ' R1: a missing RAS folder is reported; the sync control gets the ID and the QBWs-only filter.
     <Fact>
     Public Sub LoadReportsAMissingFolderAndSetsUpTheSyncControl()

@@ -126,6 +126,24 @@ Public MustInherit Class ToolTest
         Return folder
     End Function
 
+    ''' <summary>
+    ''' The other side of a transfer: client 1001's files pushed from the folder through the sync control
+    ''' stand-in, as the other tool does, waiting for its Complete.
+    ''' </summary>
+    Protected Shared Sub Push(source As String, folder As String)
+        Using sync As New AxSyncClientLib.AxRAClient With {.Username = "1001", .Password = "alpha1", .SyncDirectory = folder}
+            Dim done As Boolean = False
+            AddHandler sync.Progress, Sub(s, e) done = done OrElse e.state = SyncClientLib.State.stComplete
+            sync.Push(source)
+            Assert.True(WaitFor(Function() done))
+        End Using
+    End Sub
+
+    ''' <summary>A client's push of new files (SRD, SWD) for the firm or secondary tool to retrieve.</summary>
+    Protected Sub ClientPush(source As String, ParamArray files As String())
+        Push(source, MakeFiles(Path.Combine(Work, "client-" & source), files))
+    End Sub
+
     ''' <summary>A form's control or field, whatever its access.</summary>
     Protected Shared Function Field(Of T)(owner As Object, name As String) As T
         Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
