@@ -26,8 +26,7 @@ Partial Friend Class frmSetupClient
         Using outputFile As StreamWriter = File.CreateText(cfgFile)
             outputFile.WriteLine(user.Text)
             outputFile.WriteLine(directory.Text)
-            ' Both lists need a selected item here. ShowBox leaves ListPort unselected when the
-            ' stored port is not 9000, 9001 or 9006.
+            ' Both lists need a selected item here; ShowBox always selects one in each.
             configLine = ListFilesToSend.SelectedItem.ToString()
             outputFile.WriteLine(configLine)
             configLine = ListPort.SelectedItem.ToString()
@@ -78,6 +77,10 @@ Partial Friend Class frmSetupClient
                 End If
                 If (confline = "9006") Then
                     ListPort.SetSelected(2, True)
+                End If
+                ' Any other value, including a missing line, selects the first port.
+                If (ListPort.SelectedIndex < 0) Then
+                    ListPort.SetSelected(0, True)
                 End If
             End Using
 

@@ -54,10 +54,12 @@ Friend Class frmSetupFirm
                 ' characters, less 11 leaves "c:\remote".
                 RASFolderField.Text = Microsoft.VisualBasic.Right(gDirectory, Len(gDirectory) - Len("RAS Folder="))
                 Dim ListPortString = SR.ReadLine
-                ' A saved port that is not one of the three items leaves no item selected.
+                ' A saved port that is not one of the three items, or no port line, selects the
+                ' first item, as when there is no file, so Save always has a port to write.
                 If ListPortString = "9000" Then ListPort.SetSelected(0, True)
                 If ListPortString = "9001" Then ListPort.SetSelected(1, True)
                 If ListPortString = "9006" Then ListPort.SetSelected(2, True)
+                If ListPort.SelectedIndex < 0 Then ListPort.SetSelected(0, True)
             End Using
         Else
             ListPort.SetSelected(0, True)

@@ -58,10 +58,11 @@ Friend Class frmSetupRemote
 					ListFilesToSend.SetSelected(0, True)
 				End If
 				temp = tr.ReadLine()
-				' A port not in the list leaves no port selected.
+				' A port not in the list, including a missing line, selects the first port.
 				If temp = "9000" Then ListPort.SetSelected(0, True)
 				If temp = "9001" Then ListPort.SetSelected(1, True)
 				If temp = "9006" Then ListPort.SetSelected(2, True)
+				If ListPort.SelectedIndex < 0 Then ListPort.SetSelected(0, True)
             End Using
         Else
 			' With no settings file, the defaults are port 9000 and "QBWs only".

@@ -118,9 +118,9 @@ Partial Friend Class mainFormFirm
             Dim l_files() As String
             ' Files last saved 1000 or more days ago never count, so the default folder stays.
             lowest = 1000
-            ' Formatting and parsing back drops the time of day, so DateDiff compares against
-            ' today's midnight.
-            l_datetoday = Date.Now.ToString("MM/dd/yyyy")
+            ' Today's date without the time of day, so DateDiff compares against today's
+            ' midnight.
+            l_datetoday = Date.Today
             ' The review folder is the default and also wins ties, because the checks below use
             ' strict less-than.
             ChooseSyncFolder = gReviewDirectory & "\" & gUser

@@ -236,7 +236,9 @@ Partial Friend Class mainFormFirm
                     MyMessageBox.ShowBox("Working Data available" & vbLf & "Please click Retrieve again")
                 End If
 
-                DeleteFolder(gDirectory & "\" & gUser)
+                ' The work folder goes only when it holds no data files, so working data that
+                ' was not sent yet is kept.
+                If Directory.Exists(gDirectory & "\" & gUser) AndAlso GetFilesMultipleExt(gDirectory & "\" & gUser, "*.qbw|*.dat|*.qdf").Length = 0 Then DeleteFolder(gDirectory & "\" & gUser)
 
                 s = "FirmFROM 12"
                 WriteFileLog(s)
@@ -451,8 +453,8 @@ Partial Friend Class mainFormFirm
             WriteFileLog(s)
 
             ' Each round waits myDelay(3) while data files remain. It stops when the folder is
-            ' gone or has no .qbw, .dat or .qdf files, and it warns and gives up on the tenth
-            ' round.
+            ' gone or has no .qbw, .dat or .qdf files, and it warns and gives up when files
+            ' still remain on the tenth round.
             If Directory.Exists(gDirectory & "\" & gUser) Then
                 Dim TooLong As Integer = 0
                 Dim filecount As Integer = 99
@@ -463,7 +465,7 @@ Partial Friend Class mainFormFirm
                         filecount = dataFiles.Length
                         If filecount > 0 Then myDelay(3)
                         TooLong += 1
-                        If TooLong = 10 Then
+                        If TooLong = 10 AndAlso filecount > 0 Then
                             AddMessage("WARNING: A work folder exists" & Message0)
                             Exit Sub
                         End If
@@ -632,7 +634,7 @@ Partial Friend Class mainFormFirm
                         filecount = dataFiles.Length
                         If filecount > 0 Then myDelay(3)
                         TooLong += 1
-                        If TooLong = 10 Then
+                        If TooLong = 10 AndAlso filecount > 0 Then
                             AddMessage("WARNING: A work folder exists" & Message0)
                             Exit Sub
                         End If

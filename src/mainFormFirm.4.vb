@@ -94,7 +94,7 @@ Partial Friend Class mainFormFirm
             AddMessage(Message2)
 
         ElseIf e.state = SyncClientLib.State.stSendingCopy Then
-            Me.FileProgressBar.Value = CInt(e.bytesTransferred / e.totalBytes * 100)
+            If e.totalBytes > 0 Then Me.FileProgressBar.Value = CInt(e.bytesTransferred / e.totalBytes * 100)
             If bWroteFile = False Then
                 bWroteFile = True
             End If
@@ -106,7 +106,7 @@ Partial Friend Class mainFormFirm
             TransferDisconnected = 0
             VerifyClosed = 0
         ElseIf e.state = SyncClientLib.State.stReceiving Then
-            Me.FileProgressBar.Value = CInt(e.bytesTransferred / e.totalBytes * 100)
+            If e.totalBytes > 0 Then Me.FileProgressBar.Value = CInt(e.bytesTransferred / e.totalBytes * 100)
             If bWroteFile = False Then
                 bWroteFile = True
             End If
@@ -209,8 +209,8 @@ Partial Friend Class mainFormFirm
     'Review\FirmOffice\
     Private Sub ReceiveFiles()
         'create log file
-        Dim log As StreamWriter = File.AppendText("receiver.log")
-        Dim llog As StreamWriter = File.CreateText("receiver.last.log")
+        Dim log As StreamWriter = File.AppendText(My.Application.Info.DirectoryPath + "\" + "receiver.log")
+        Dim llog As StreamWriter = File.CreateText(My.Application.Info.DirectoryPath + "\" + "receiver.last.log")
         Dim errorValue As String = ""
 
         'parse clients name
@@ -308,7 +308,9 @@ Partial Friend Class mainFormFirm
     End Function
 
     Private Sub btnDownload_Click(sender As Object, e As EventArgs) Handles btnDownload.Click
-        If (cboClients.Text <> "Select a Pending Client ...") And (cboClients.Items.Count > 0) Then
+        ' Item 0 is always a placeholder ("Select a Pending Client ...", "No Pending Clients" or
+        ' the login prompt), never a client.
+        If (cboClients.SelectedIndex > 0) Then
             ClearMessageBox()
             ReceiveFiles()
         Else
@@ -526,7 +528,7 @@ Partial Friend Class mainFormFirm
 
     Private Sub btnSupportTicket_Click(sender As Object, e As EventArgs) Handles btnSupportTicket.Click
         If RASAPI_LoggedIn Then
-            Process.Start("https://firms.portal.example/ClientsAndFirms/Firms/LoginPage/" + _strUsername + "/" + _strPassword + "/OpenTicket")
+            Process.Start("https://firms.portal.example/ClientsAndFirms/Firms/LoginPage/" + Uri.EscapeDataString(_strUsername) + "/" + Uri.EscapeDataString(_strPassword) + "/OpenTicket")
         Else
             MyMessageBox.ShowBox("Click Login button above")
         End If

@@ -67,8 +67,9 @@ Partial Class mainFormFirm
             MyMessageBox.ShowBox("Logs have been sent")
         Catch ex As Exception
             ' Clears the shared flag so code reading it later does not treat a send as still
-            ' running.
+            ' running, and tells the user the logs did not go.
             rsyncProcessing = False
+            MyMessageBox.ShowBox("Logs were not sent: " + ex.Message)
         End Try
     End Sub
 
@@ -102,7 +103,7 @@ Partial Class mainFormFirm
     Private Sub btnLORVIROMgmt_Click(sender As Object, e As EventArgs) Handles btnRASMgmt.Click
 
         If RASAPI_LoggedIn Then
-            Process.Start("https://firms.service.example/ClientsAndFirms/Firms/LoginPage/" + _strUsername + "/" + _strPassword + "/Home")
+            Process.Start("https://firms.service.example/ClientsAndFirms/Firms/LoginPage/" + Uri.EscapeDataString(_strUsername) + "/" + Uri.EscapeDataString(_strPassword) + "/Home")
         Else
             MyMessageBox.ShowBox("Click Login button above")
         End If
@@ -243,7 +244,7 @@ Partial Class mainFormFirm
 
     Private Sub cbRetrieves_Change(sender As Object, e As EventArgs) Handles cbRetrieves.SelectedIndexChanged
 
-        Dim RetrieveSelection As String = cbRetrieves.SelectedItem.ToString
+        Dim RetrieveSelection As String = CStr(cbRetrieves.SelectedItem)
 
         ' The loop does not stop at a match. When two clients show the same text, the last one in
         ' the list wins.
@@ -366,7 +367,7 @@ Partial Class mainFormFirm
 
     Private Sub cbSends_Change(sender As Object, e As EventArgs) Handles cbSends.SelectedIndexChanged
 
-        Dim SendSelection As String = cbSends.SelectedItem.ToString
+        Dim SendSelection As String = CStr(cbSends.SelectedItem)
 
         ' The loop does not stop at a match. When two clients show the same text, the last one in
         ' the list wins.
@@ -437,8 +438,8 @@ Partial Class mainFormFirm
             Dim downloadlastmessage As StreamWriter = Nothing
 
             Try
-                downloadmessage = File.AppendText("sender.SR.log")
-                downloadlastmessage = File.AppendText("sender.SR.last.log")
+                downloadmessage = File.AppendText(My.Application.Info.DirectoryPath + "\sender.SR.log")
+                downloadlastmessage = File.AppendText(My.Application.Info.DirectoryPath + "\sender.SR.last.log")
 
                 MakeDiagsHeader()
 
@@ -483,8 +484,9 @@ Partial Class mainFormFirm
                     ' Upload keys use forward slashes, so they are turned back into backslashes
                     ' here to find the list item again. Each item's Text must be the relative path
                     ' that was sent, and its Tag must be the local file to read. For example,
-                    ' "Tax\a.pdf" goes out as "Tax/a.pdf" and is matched back to "Tax\a.pdf".
-                    Dim LvItm As ListViewItem = lvSecureSend.FindItemWithText(s3file.s3path.Replace("/", "\"))
+                    ' "Tax\a.pdf" goes out as "Tax/a.pdf" and is matched back to "Tax\a.pdf" only,
+                    ' never to an item whose text merely begins with it.
+                    Dim LvItm As ListViewItem = lvSecureSend.FindItemWithText(s3file.s3path.Replace("/", "\"), False, 0, False)
 
                     Try
                         downloadmessage.WriteLine("Calling objDocuments.upload() for file: " + LvItm.Tag.ToString)
@@ -502,7 +504,7 @@ Partial Class mainFormFirm
                     End Try
                     ' Every returned file leaves the list after its attempt, whether or not the
                     ' upload succeeded. Only the log files record which ones failed.
-                    LvItm.Remove()
+                    If LvItm IsNot Nothing Then LvItm.Remove()
                     lvSecureSend.Refresh()
                 Next
 
@@ -576,7 +578,7 @@ Partial Class mainFormFirm
 
     Private Sub cbSRClientList_Change(sender As Object, e As EventArgs) Handles cbSRClientList.SelectedIndexChanged
 
-        Dim SelectedClient As String = cbSRClientList.SelectedItem.ToString
+        Dim SelectedClient As String = CStr(cbSRClientList.SelectedItem)
 
         Try
             For Each client As Client In FullClientList
@@ -631,7 +633,7 @@ Partial Class mainFormFirm
                 LastTimeClosed = File.GetLastWriteTime(fileFullPath)
 
                 'check if last write to QB file was made after last transfer
-                TimeSinceLastSync = DateDiff(DateInterval.Hour, LastSync, LastTimeClosed)
+                TimeSinceLastSync = DateDiff(DateInterval.Second, LastSync, LastTimeClosed)
 
                 If TimeSinceLastSync > 0 Then
                     'Create folder for backup if not exists

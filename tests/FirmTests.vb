@@ -85,7 +85,8 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F3: Retrieve Data for a client chosen in cbRetrieves pulls the review data first, then the working data.
+    ' F3: Retrieve Data for a client chosen in cbRetrieves pulls the review data first, then the working data,
+    ' keeping aside a backup file changed since the last send to the client.
     <Fact>
     Public Sub RetrieveDataPullsReviewThenWorkingDataOfTheChosenClient()
         Ui.Run(Sub()
@@ -102,10 +103,14 @@ Public Class FirmTests
                    Assert.Contains("Working Data available", Shown())
                    Assert.Equal(0, Flag("SendOnly"))
                    Assert.Equal(1, Flag("ClientTo"))
+                   SetFlag("FirmTo", 1)
+                   Dim live As String = Path.Combine(MakeFiles(InRas("backup", "1001", "fromclient"), {"books.qbw"}), "books.qbw")
+                   File.SetLastWriteTime(live, Date.Now.AddSeconds(30))
                    Field(Of ComboBox)(firm, "cbRetrieves").SelectedItem = "1001 - Smith & Co"
                    Click(firm, "btnTransferRetrieveData")
                    Assert.Equal({"books.qbw", "books.tlg"}, Names(InRas("work", "1001")))
                    Assert.Equal({"books.qbw", "books.tlg"}, Names(InRas("backup", "1001", "fromclient")))
+                   Assert.Equal({"books.qbw"}, Names(Directory.GetDirectories(InRas("backup", "1001", "fromclient")).Single()))
                    Assert.Equal(1, Flag("FirmFrom"))
                    Assert.Equal(0, Flag("ClientTo"))
                    Assert.Contains(Message9, firm.statusBox.Text)
@@ -276,7 +281,8 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F3/F4 rules: nothing flagged, a work folder in the way, an empty work folder, a wrong password, a transfer running.
+    ' F3/F4 rules: nothing flagged, a work folder in the way (kept by a review retrieve), an empty work folder, a wrong
+    ' password, a transfer running.
     <Fact>
     Public Sub TransfersRefuseWhatTheRulesForbid()
         Ui.Run(Sub()
@@ -289,6 +295,10 @@ Public Class FirmTests
                    SetFlag("ClientTo", 1)
                    Transfer(firm, "btnTransferRetrieveData")
                    Assert.Contains("WARNING: A work folder exists", firm.statusBox.Text)
+                   ClientPush("SRD", "review.qbw")
+                   SetFlag("SendOnly", 1)
+                   Transfer(firm, "btnTransferRetrieveData")
+                   Assert.Equal({"books.qbw"}, Names(InRas("work", "1001")))
                    File.Delete(InRas("work", "1001", "books.qbw"))
                    SetFlag("FirmFrom", 1)
                    Transfer(firm, "btnTransferSendToClient")
@@ -307,7 +317,8 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F3 rule: ChooseSyncFolder takes the folder holding the most recently saved data file, review on ties.
+    ' F3 rule: ChooseSyncFolder takes the folder holding the most recently saved data file, review on ties, whatever
+    ' the machine's date format.
     <Fact>
     Public Sub ChooseSyncFolderTakesTheNewestDataFolder()
         Ui.Run(Sub()
@@ -327,6 +338,12 @@ Public Class FirmTests
                    Assert.Equal(toclient, choose())
                    saved(InRas("review", "1001"), 1)
                    Assert.Equal(review, choose())
+                   Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+                   Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+                   saved(InRas("review", "1001"), 5)
+                   Dim dayFirst As String = choose()
+                   Threading.Thread.CurrentThread.CurrentCulture = culture
+                   Assert.Equal(toclient, dayFirst)
                End Sub)
     End Sub
 

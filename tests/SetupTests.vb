@@ -76,4 +76,18 @@ Public Class SetupTests
                    Assert.True(Directory.Exists(folder))
                End Sub)
     End Sub
+
+    ' J1-J3 rule: Reconfigure on a config whose port is not listed selects the first port, so Save has one to write.
+    <Fact>
+    Public Sub ReconfigureSelectsTheFirstPortWhenTheSavedOneIsNotListed()
+        Ui.Run(Sub()
+                   Dim folder As String = MakeFiles(Path.Combine(Work, "ras"), {})
+                   Click(Start("client", "1001", folder, "All", "9005"), "btnReconfigure")
+                   Assert.Equal("9000", Global.TransferTool.My.MyProject.Forms.frmSetupClient.ListPort.SelectedItem)
+                   Click(Start("firm", "RAS Folder=" & folder, "9005"), "Reconfigure")
+                   Assert.Equal("9000", Global.TransferTool.My.MyProject.Forms.frmSetupFirm.ListPort.SelectedItem)
+                   Click(Start("secondary", "1001", folder, "All", "9005"), "Reconfigure")
+                   Assert.Equal("9000", Global.TransferTool.My.MyProject.Forms.frmSetupRemote.ListPort.SelectedItem)
+               End Sub)
+    End Sub
 End Class
