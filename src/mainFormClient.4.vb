@@ -662,7 +662,7 @@ Partial Class mainFormClient
         ElseIf e.state = 2 Then
             ' This gives a percentage of the current file. For example, 512 of 2048 bytes gives
             ' 25.
-            FileProgressBar.Value = CInt(e.bytesTransferred / e.totalBytes * 100)
+            If e.totalBytes > 0 Then FileProgressBar.Value = CInt(e.bytesTransferred / e.totalBytes * 100)
 
             If bWroteFile = False Then
                 bWroteFile = True
@@ -682,7 +682,7 @@ Partial Class mainFormClient
             TransferDisconnected = 0
             VerifyClosed = 0
         ElseIf e.state = 5 Then
-            FileProgressBar.Value = CInt(e.bytesTransferred / e.totalBytes * 100)
+            If e.totalBytes > 0 Then FileProgressBar.Value = CInt(e.bytesTransferred / e.totalBytes * 100)
             If bWroteFile = False Then
                 bWroteFile = True
             End If

@@ -44,7 +44,7 @@ Partial Class mainFormClient
 
 					'If the file in the transfer folder is newer than that in the backup folder
 					'then return TRUE that we should copy the file
-					If DateDiff(DateInterval.Hour,sShortDate, sLongDate) > 0 Then
+					If DateDiff(DateInterval.Second,sShortDate, sLongDate) > 0 Then
 						NeedsCopyToBackupFolder = True
 					End If
 				Else
@@ -70,6 +70,7 @@ Partial Class mainFormClient
 			objLogin = objGov.login(strUsername, strPassword, "client")
 			strToken = objLogin.token
 		catch ex As Exception
+			strToken = ""
 			if ex.Message = "User not authorized" then
 				MyMessageBox.ShowBox("User not authorized")				
 			Else
@@ -327,7 +328,7 @@ Partial Class mainFormClient
 	
             'before we upload any files check that none are locked
             For Each uploadRecord As uploadFilesData In arrayUpload
-                Dim itm As ListViewItem = lvSecureSend.FindItemWithText(uploadRecord.s3path.Replace("/", "\"))
+                Dim itm As ListViewItem = lvSecureSend.FindItemWithText(uploadRecord.s3path.Replace("/", "\"), True, 0, False)
                 If IsFileLocked(itm.Tag.ToString) Then
                     MyMessageBox.ShowBox("Please close any open documents and try again")
                     strFile.Close()
@@ -338,7 +339,7 @@ Partial Class mainFormClient
 
             SSFile.WriteLine ("Files sent:")
             For Each uploadRecord As uploadFilesData In arrayUpload
-                Dim itm As ListViewItem = lvSecureSend.FindItemWithText(uploadRecord.s3path.Replace("/", "\"))
+                Dim itm As ListViewItem = lvSecureSend.FindItemWithText(uploadRecord.s3path.Replace("/", "\"), True, 0, False)
                 Try
                     strFile.WriteLine ("Calling objDocuments.upload() for file: " & itm.Tag.ToString)
                     strMsg = objDocuments.upload(uploadRecord.s3url, itm.Tag.ToString)
@@ -356,7 +357,7 @@ Partial Class mainFormClient
             Next
 
         Catch ex As Exception
-			strFile.WriteLine(ex)
+			If strFile IsNot Nothing Then strFile.WriteLine(ex)
 		Finally
 			Cursor = System.Windows.Forms.Cursors.Default
 			SSProgressBar.Visible = False

@@ -102,12 +102,14 @@ Public Class ClientTransferTests
                End Sub)
     End Sub
 
-    ' C6: Secure Send adds files from both trees, clears, and uploads the list to the stand-in storage.
+    ' C6: Secure Send adds files from both trees, clears, and uploads the list to the stand-in storage;
+    ' an open file is caught though another name begins with its own; a locked sender.log is an upload issue.
     <Fact>
     Public Sub SecureSendAddsFromTheTreesAndUploadsTheList()
         Ui.Run(Sub()
                    Dim downloads As String = MakeFiles(Path.Combine(Home, "Downloads"), {"c.txt"})
                    Dim tax As String = MakeFiles(Path.Combine(downloads, "Tax"), {"a.pdf", "b.pdf"})
+                   Dim letters As String = MakeFiles(Path.Combine(downloads, "Letters"), {"a.doc", "a.docx"})
                    Dim client As mainFormClient = StartClient({})
                    client.tabGlobalLORVIROControl.SelectedTab = client.tabGlobalSecureSend
                    Dim list As ListView = Field(Of ListView)(client, "lvSecureSend")
@@ -135,6 +137,18 @@ Public Class ClientTransferTests
                    Assert.Empty(Texts(list))
                    Assert.Contains("documents from client 1001", File.ReadAllText(Path.Combine(Storage, "notifications.log")))
                    Assert.Contains("c.txt", File.ReadAllText(Path.Combine(Storage, "logs", "1001", "sender.last.log")))
+                   For Each name As String In {"a.docx", "a.doc"}
+                       favorites.SelectedNode = Reveal(favorites.Nodes, Path.Combine(letters, name))
+                       Click(client, "tvFavorites", "OnDoubleClick")
+                   Next
+                   Using New FileStream(Path.Combine(letters, "a.doc"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+                       Click(client, "btnSecureSend")
+                   End Using
+                   Assert.Equal("Please close any open documents and try again", Shown())
+                   Using New FileStream(Path.Combine(AppDir, "sender.log"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+                       Click(client, "btnSecureSend")
+                   End Using
+                   Assert.Contains("Upload Issue", client.statusBox.Text)
                End Sub)
     End Sub
 
@@ -245,7 +259,7 @@ Public Class ClientTransferTests
                End Sub)
     End Sub
 
-    ' Rules: a wrong password is reported by the transfers (Message3) and by Secure Send.
+    ' Rules: a wrong password is reported by the transfers (Message3) and by Secure Send, also after an earlier login.
     <Fact>
     Public Sub AWrongPasswordIsReported()
         Ui.Run(Sub()
@@ -255,6 +269,9 @@ Public Class ClientTransferTests
                    Assert.Equal(Message3, client.statusBox.Text.Trim())
                    Assert.Equal(0, Flag("SendOnly"))
                    Assert.Empty(Names(Sync("review")))
+                   client.password.Text = "alpha1"
+                   Click(client, "btnSecureRetrieve")
+                   client.password.Text = "wrong"
                    Field(Of ListView)(client, "lvSecureSend").Items.Add("Accounting Data\books.qbw").Tag = Path.Combine(gDirectory, "books.qbw")
                    Click(client, "btnSecureSend")
                    Assert.Equal("ID or password was not correct", Shown())
@@ -294,7 +311,7 @@ Public Class ClientTransferTests
                End Sub)
     End Sub
 
-    ' Rules: an up-to-date backup is not copied again; one an hour older than the live file is.
+    ' Rules: an up-to-date backup is not copied again; one older than the live file is, also by less than an hour.
     <Fact>
     Public Sub OnlyAStaleBackupIsRecopied()
         Ui.Run(Sub()
@@ -309,6 +326,10 @@ Public Class ClientTransferTests
                    File.SetLastWriteTime(live, Date.Now.AddHours(2))
                    Click(client, "btnTransferReview")
                    Assert.Equal("data of books.qbw", File.ReadAllText(backup))
+                   File.WriteAllText(live, "changed")
+                   File.SetLastWriteTime(live, File.GetLastWriteTime(backup).AddMinutes(30))
+                   Click(client, "btnTransferReview")
+                   Assert.Equal("changed", File.ReadAllText(backup))
                End Sub)
     End Sub
 
