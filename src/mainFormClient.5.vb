@@ -286,8 +286,8 @@ Partial Class mainFormClient
 
             ' sender.log is appended to across runs. sender.last.log is recreated so it holds only
             ' this run.
-            strFile = File.AppendText("sender.log")
-			SSfile = File.CreateText("sender.last.log")
+            strFile = File.AppendText(My.Application.Info.DirectoryPath & "\sender.log")
+			SSfile = File.CreateText(My.Application.Info.DirectoryPath & "\sender.last.log")
 			MakeDiagsHeader()
 
 			For Each thing as String in DiagsHeader
@@ -400,8 +400,8 @@ Partial Class mainFormClient
 	
 	Private Sub ReceiveFiles()
 
-        Dim strFile As StreamWriter = File.AppendText("receiver.SR.log")
-        Dim SSfile As StreamWriter = File.CreateText("receiver.SR.last.log")
+        Dim strFile As StreamWriter = File.AppendText(My.Application.Info.DirectoryPath & "\receiver.SR.log")
+        Dim SSfile As StreamWriter = File.CreateText(My.Application.Info.DirectoryPath & "\receiver.SR.last.log")
         Dim strMsg As String = ""
         Dim strUsername As String = gUser
         MakeDiagsHeader()
@@ -429,16 +429,23 @@ Partial Class mainFormClient
 		End If
 	
 		' Nothing is downloaded until the service reports the account ready. Both logs are closed
-		' on each early exit.
-		if objDocuments.SR_IsIDReady (strToken) = False then
-            AddMessage("Data not ready")
-			strFile.WriteLine("Data not ready")
+		' on each early exit, and when either call to the service throws.
+		Dim arrayDownload As List(Of downloadFilesData)
+		Try
+			if objDocuments.SR_IsIDReady (strToken) = False then
+                AddMessage("Data not ready")
+				strFile.WriteLine("Data not ready")
+				strFile.Close
+				SSFile.Close
+				Exit Sub
+			End If
+
+            arrayDownload = objDocuments.SR_secureDownloadUrls(strToken, strUsername)
+		Catch
 			strFile.Close
 			SSFile.Close
-			Exit Sub
-		End If
-
-        Dim arrayDownload As List(Of downloadFilesData) = objDocuments.SR_secureDownloadUrls(strToken, strUsername)
+			Throw
+		End Try
         If arrayDownload.Count > 0 Then
             SSFile.WriteLine("Files retrieved:")
             For Each downloadRecord As downloadFilesData In arrayDownload
