@@ -44,7 +44,7 @@ Partial Class mainFormClient
 
 					'If the file in the transfer folder is newer than that in the backup folder
 					'then return TRUE that we should copy the file
-					If DateDiff(DateInterval.Hour,sShortDate, sLongDate) > 0 Then
+					If DateDiff(DateInterval.Second,sShortDate, sLongDate) > 0 Then
 						NeedsCopyToBackupFolder = True
 					End If
 				Else
@@ -70,6 +70,7 @@ Partial Class mainFormClient
 			objLogin = objGov.login(strUsername, strPassword, "client")
 			strToken = objLogin.token
 		catch ex As Exception
+			strToken = ""
 			if ex.Message = "User not authorized" then
 				MyMessageBox.ShowBox("User not authorized")				
 			Else
@@ -285,8 +286,8 @@ Partial Class mainFormClient
 
             ' sender.log is appended to across runs. sender.last.log is recreated so it holds only
             ' this run.
-            strFile = File.AppendText("sender.log")
-			SSfile = File.CreateText("sender.last.log")
+            strFile = File.AppendText(My.Application.Info.DirectoryPath & "\sender.log")
+			SSfile = File.CreateText(My.Application.Info.DirectoryPath & "\sender.last.log")
 			MakeDiagsHeader()
 
 			For Each thing as String in DiagsHeader
@@ -327,7 +328,7 @@ Partial Class mainFormClient
 	
             'before we upload any files check that none are locked
             For Each uploadRecord As uploadFilesData In arrayUpload
-                Dim itm As ListViewItem = lvSecureSend.FindItemWithText(uploadRecord.s3path.Replace("/", "\"))
+                Dim itm As ListViewItem = lvSecureSend.FindItemWithText(uploadRecord.s3path.Replace("/", "\"), True, 0, False)
                 If IsFileLocked(itm.Tag.ToString) Then
                     MyMessageBox.ShowBox("Please close any open documents and try again")
                     strFile.Close()
@@ -338,7 +339,7 @@ Partial Class mainFormClient
 
             SSFile.WriteLine ("Files sent:")
             For Each uploadRecord As uploadFilesData In arrayUpload
-                Dim itm As ListViewItem = lvSecureSend.FindItemWithText(uploadRecord.s3path.Replace("/", "\"))
+                Dim itm As ListViewItem = lvSecureSend.FindItemWithText(uploadRecord.s3path.Replace("/", "\"), True, 0, False)
                 Try
                     strFile.WriteLine ("Calling objDocuments.upload() for file: " & itm.Tag.ToString)
                     strMsg = objDocuments.upload(uploadRecord.s3url, itm.Tag.ToString)
@@ -356,7 +357,7 @@ Partial Class mainFormClient
             Next
 
         Catch ex As Exception
-			strFile.WriteLine(ex)
+			If strFile IsNot Nothing Then strFile.WriteLine(ex)
 		Finally
 			Cursor = System.Windows.Forms.Cursors.Default
 			SSProgressBar.Visible = False
@@ -399,8 +400,8 @@ Partial Class mainFormClient
 	
 	Private Sub ReceiveFiles()
 
-        Dim strFile As StreamWriter = File.AppendText("receiver.SR.log")
-        Dim SSfile As StreamWriter = File.CreateText("receiver.SR.last.log")
+        Dim strFile As StreamWriter = File.AppendText(My.Application.Info.DirectoryPath & "\receiver.SR.log")
+        Dim SSfile As StreamWriter = File.CreateText(My.Application.Info.DirectoryPath & "\receiver.SR.last.log")
         Dim strMsg As String = ""
         Dim strUsername As String = gUser
         MakeDiagsHeader()
@@ -428,16 +429,23 @@ Partial Class mainFormClient
 		End If
 	
 		' Nothing is downloaded until the service reports the account ready. Both logs are closed
-		' on each early exit.
-		if objDocuments.SR_IsIDReady (strToken) = False then
-            AddMessage("Data not ready")
-			strFile.WriteLine("Data not ready")
+		' on each early exit, and when either call to the service throws.
+		Dim arrayDownload As List(Of downloadFilesData)
+		Try
+			if objDocuments.SR_IsIDReady (strToken) = False then
+                AddMessage("Data not ready")
+				strFile.WriteLine("Data not ready")
+				strFile.Close
+				SSFile.Close
+				Exit Sub
+			End If
+
+            arrayDownload = objDocuments.SR_secureDownloadUrls(strToken, strUsername)
+		Catch
 			strFile.Close
 			SSFile.Close
-			Exit Sub
-		End If
-
-        Dim arrayDownload As List(Of downloadFilesData) = objDocuments.SR_secureDownloadUrls(strToken, strUsername)
+			Throw
+		End Try
         If arrayDownload.Count > 0 Then
             SSFile.WriteLine("Files retrieved:")
             For Each downloadRecord As downloadFilesData In arrayDownload
