@@ -584,7 +584,7 @@ Partial Class mainFormClient
 
                     ' Unlike CheckForLiveFiles, this compares each backup .qbw with the server's
                     ' last ClientTo time, not with the live file.
-                    intDiff = DateDiff(DateInterval.Hour, CTsent, datBranchFileTime)
+                    intDiff = DateDiff(DateInterval.Second, CTsent, datBranchFileTime)
 
                     If intDiff > 0 Then
                         FoundLiveFile = 1

@@ -486,7 +486,7 @@ Partial Class mainFormFirm
                     ' that was sent, and its Tag must be the local file to read. For example,
                     ' "Tax\a.pdf" goes out as "Tax/a.pdf" and is matched back to "Tax\a.pdf" only,
                     ' never to an item whose text merely begins with it.
-                    Dim LvItm As ListViewItem = lvSecureSend.FindItemWithText(s3file.s3path.Replace("/", "\"), False, 0, False)
+                    Dim LvItm As ListViewItem = lvSecureSend.FindItemWithText(s3file.s3path.Replace("/", "\"), True, 0, False)
 
                     Try
                         downloadmessage.WriteLine("Calling objDocuments.upload() for file: " + LvItm.Tag.ToString)
