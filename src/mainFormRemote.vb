@@ -158,7 +158,7 @@ Friend Class mainFormRemote
             Dim d2 As Date
             Dim tdate As Object
             ' Today's date with the time of day dropped, so ages count calendar days.
-            d2 = CDate(Now().ToString("MM/dd/yyyy"))
+            d2 = Date.Today
             minFolder = gReviewDirectory & "\" & gUser
 
             ' The review scan only lowers minDate and never sets minFolder, so it acts as the bar
@@ -276,9 +276,9 @@ Friend Class mainFormRemote
                 AxRAClient1.SyncDirectory = ReviewDir
                 AxRAClient1.PullDirectory = ReviewDir
 
+                rsyncProcessing = True
                 AxRAClient1.Pull("FRRD")
 
-                rsyncProcessing = True
                 ' Only the stateSyncComplete event clears rsyncProcessing. DoEvents keeps the form
                 ' and the control's events running meanwhile.
                 Do While rsyncProcessing = True
@@ -329,9 +329,9 @@ Friend Class mainFormRemote
                 AxRAClient1.SyncDirectory = synchFolder
                 AxRAClient1.PullDirectory = WorkDir
 
+                rsyncProcessing = True
                 AxRAClient1.Pull("FRWD")
 
-                rsyncProcessing = True
                 Do While rsyncProcessing = True
                     System.Windows.Forms.Application.DoEvents()
                 Loop
@@ -511,12 +511,12 @@ Friend Class mainFormRemote
 
             ' Source and destination are both WorkDir. The files are moved away only after a
             ' successful push.
+            rsyncProcessing = True
             AxRAClient1.Push("FSTC")
 
             writeLogButton = "FirmTo5"
             Call WriteFileLog(writeLogButton)
 
-            rsyncProcessing = True
             Do While rsyncProcessing = True
                 System.Windows.Forms.Application.DoEvents()
             Loop
@@ -625,6 +625,13 @@ Friend Class mainFormRemote
 
     Public Sub Send_Log_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Send_Log.Click
 
+        ' The log goes through the same control and wait flag as Retrieve and Send, so it is refused
+        ' while one of them runs, and they are refused while it runs.
+        If NoClick = 1 Then
+            MyMessageBox.ShowBox("You can not use this utility" & vbLf & "while a transfer is in progress")
+            Exit Sub
+        End If
+        NoClick = 1
         Try
             If File.Exists(My.Application.Info.DirectoryPath & "\RemoteTool.log") Then
                 ' Set before SendFile, so a completion event that fires early still ends the wait.
@@ -641,6 +648,7 @@ Friend Class mainFormRemote
         Catch ex As Exception
             rsyncProcessing = False
         End Try
+        NoClick = 0
 
     End Sub
 
@@ -756,8 +764,8 @@ Friend Class mainFormRemote
 
             ' This wait resets rsyncProcessing, so callers must set it again before their own
             ' waits, as they do.
-            AxRAClient1.SendFile(My.Application.Info.DirectoryPath & "\" & TextName)
             rsyncProcessing = True
+            AxRAClient1.SendFile(My.Application.Info.DirectoryPath & "\" & TextName)
             Do While rsyncProcessing = True
                 System.Windows.Forms.Application.DoEvents()
             Loop
@@ -835,8 +843,11 @@ Friend Class mainFormRemote
             Call AddMessage(msg0)
             Message2 = msg0
         ElseIf e.state = SyncClientLib.State.stateSendingCopy Then
-            ' Per-file percentage: for example, 2500 of 10000 bytes gives 25.
-            ProgressBar2.Value = (e.bytesTransferred / e.totalBytes) * 100
+            ' Per-file percentage: for example, 2500 of 10000 bytes gives 25. An empty file (0 bytes
+            ' in all) leaves the bar as it is.
+            If e.totalBytes > 0 Then
+                ProgressBar2.Value = (e.bytesTransferred / e.totalBytes) * 100
+            End If
             If bWroteFile = False Then
                 bWroteFile = True
             End If
@@ -850,7 +861,9 @@ Friend Class mainFormRemote
             TransferDisconnected = 0
             VerifyClosed = 0
         ElseIf e.state = SyncClientLib.State.stateReceiving Then
-            ProgressBar2.Value = (e.bytesTransferred / e.totalBytes) * 100
+            If e.totalBytes > 0 Then
+                ProgressBar2.Value = (e.bytesTransferred / e.totalBytes) * 100
+            End If
             If bWroteFile = False Then
                 bWroteFile = True
             End If
@@ -897,8 +910,11 @@ Friend Class mainFormRemote
     Private Sub WriteFileLog(ByRef msg As String)
         Try
             FileOpen(1, My.Application.Info.DirectoryPath & "\RemoteTool.log", OpenMode.Append)
-            PrintLine(1, Now & " " & msg)
-            FileClose(1)
+            Try
+                PrintLine(1, Now & " " & msg)
+            Finally
+                FileClose(1)
+            End Try
         Catch ex As Exception
 
         End Try

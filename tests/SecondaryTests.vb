@@ -51,6 +51,7 @@ Public Class SecondaryTests
     End Sub
 
     ' R3: Send needs FirmFrom=1, pushes FSTC, moves the work folder to backup\toclient and swaps the flags; then nothing is left.
+    ' An empty file's progress (0 of 0 bytes) leaves the bar as it is.
     <Fact>
     Public Sub SendPushesTheWorkFolderAndMovesItToTheBackup()
         Ui.Run(Sub()
@@ -68,6 +69,9 @@ Public Class SecondaryTests
                    Assert.Contains(Message9, main.statusBox.Text)
                    Click(main, "btnSend")
                    Assert.Contains(Message8, main.statusBox.Text)
+                   Dim progress As MethodInfo = main.GetType().GetMethod("AxRAClient1_Progress", BindingFlags.Instance Or BindingFlags.NonPublic)
+                   progress.Invoke(main, {Nothing, New AxSyncClientLib._IRAClientEvents_ProgressEvent With {.state = SyncClientLib.State.stateSendingCopy, .filename = "empty.qbw"}})
+                   Assert.Equal(0, main.ProgressBar2.Value)
                End Sub)
     End Sub
 
@@ -163,7 +167,7 @@ Public Class SecondaryTests
                End Sub)
     End Sub
 
-    ' R2, R3, R5 rule: while a transfer runs, Retrieve, Send and Reconfigure are refused.
+    ' R2, R3, R5 rule: while a transfer runs, Retrieve, Send, Send Log and Reconfigure are refused; while Send Log runs, Retrieve is.
     <Fact>
     Public Sub ButtonsAndReconfigureAreRefusedWhileATransferRuns()
         Ui.Run(Sub()
@@ -176,9 +180,16 @@ Public Class SecondaryTests
                    Application.OpenForms.OfType(Of MyMessageBox)().Single().Close()
                    Click(main, "btnSend")
                    Assert.Equal("You can not use this button" & vbLf & "while a transfer is in progress", Shown())
+                   Click(main, "Send_Log")
+                   Assert.Equal("You can not use this utility" & vbLf & "while a transfer is in progress", Shown())
                    Click(main, "Reconfigure")
                    Assert.Equal("You can not use this utility" & vbLf & "while a transfer is in progress", Shown())
                    Assert.Empty(Application.OpenForms.OfType(Of frmSetupRemote)())
+                   NoClick = 0
+                   File.WriteAllText(Path.Combine(AppDir, "RemoteTool.log"), "log")
+                   main.BeginInvoke(New Action(Sub() Click(main, "btnRetrieve")))
+                   Click(main, "Send_Log")
+                   Assert.Equal(1, Flag("ClientTo"))
                End Sub)
     End Sub
 End Class
