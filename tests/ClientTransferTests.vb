@@ -16,7 +16,8 @@ Public Class ClientTransferTests
                End Sub)
     End Sub
 
-    ' C2: Send Review Data copies the data to backup, pushes it and flags SendOnly.
+    ' C2: Send Review Data copies the data to backup, pushes it and flags SendOnly; an empty file's progress (0 of 0
+    ' bytes) leaves the bar as it is.
     <Fact>
     Public Sub SendReviewDataBacksUpPushesAndFlagsSendOnly()
         Ui.Run(Sub()
@@ -27,6 +28,9 @@ Public Class ClientTransferTests
                    Assert.Equal({"books.qbw", "books.tlg"}, Names(Path.Combine(Storage, "sync", "1001", "review")))
                    Assert.Equal(1, Flag("SendOnly"))
                    Assert.Contains(Message9, client.statusBox.Text)
+                   Dim progress As MethodInfo = GetType(mainFormClient).GetMethod("AxRAClient1_Progress", BindingFlags.Instance Or BindingFlags.NonPublic)
+                   progress.Invoke(client, {Nothing, New AxSyncClientLib._IRAClientEvents_ProgressEvent With {.state = SyncClientLib.State.stSendingCopy, .filename = "empty.qbw"}})
+                   Assert.Equal(0, Field(Of ProgressBar)(client, "FileProgressBar").Value)
                End Sub)
     End Sub
 
