@@ -22,16 +22,16 @@ Public Class RASAPIInteract
         Return JsonConvert.DeserializeObject(Of Date)(Send(FlagPath(direction, user) & "/lastset"))
     End Function
 
-    Public Function APILogin(username As String, password As String) As Class1.loginDta
-        Return JsonConvert.DeserializeObject(Of Class1.loginDta)(Send("login", "POST", New With {username, password}))
+    Public Function APILogin(username As String, password As String) As RASAPIData.loginData
+        Return JsonConvert.DeserializeObject(Of RASAPIData.loginData)(Send("login", "POST", New With {username, password}))
     End Function
 
-    Public Function ClientRetrieves(token As String) As List(Of Class1.clientData)
-        Return JsonConvert.DeserializeObject(Of List(Of Class1.clientData))(Send("clients/retrieves", token:=token))
+    Public Function ClientRetrieves(token As String) As List(Of RASAPIData.clientData)
+        Return JsonConvert.DeserializeObject(Of List(Of RASAPIData.clientData))(Send("clients/retrieves", token:=token))
     End Function
 
-    Public Function ClientSends(token As String) As List(Of Class1.clientData)
-        Return JsonConvert.DeserializeObject(Of List(Of Class1.clientData))(Send("clients/sends", token:=token))
+    Public Function ClientSends(token As String) As List(Of RASAPIData.clientData)
+        Return JsonConvert.DeserializeObject(Of List(Of RASAPIData.clientData))(Send("clients/sends", token:=token))
     End Function
 
     Private Function FlagPath(flag As String, user As String) As String

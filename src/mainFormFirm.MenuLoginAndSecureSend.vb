@@ -194,9 +194,7 @@ Partial Class mainFormFirm
             Dim r As New RASAPIInteract
 
             If LoginToken = "" Then
-                Dim LoginDta As New Class1.loginDta
-                LoginDta = r.APILogin(_strUsername, _strPassword)
-                LoginToken = LoginDta.tokenString
+                LoginToken = r.APILogin(_strUsername, _strPassword).tokenString
                 RASAPI_LoggedIn = True
             End If
         Catch ex As Exception
@@ -222,7 +220,7 @@ Partial Class mainFormFirm
             Else
                 cbRetrieves.Items.Add("Select a Pending Client ...")
 
-                For Each client As Class1.clientData In RetrieveList
+                For Each client As RASAPIData.clientData In RetrieveList
                     cbRetrieves.Items.Add(client.id + " - " + client.companyName)
                 Next
             End If
@@ -248,7 +246,7 @@ Partial Class mainFormFirm
 
         ' The loop does not stop at a match. When two clients show the same text, the last one in
         ' the list wins.
-        For Each client As Class1.clientData In RetrieveList
+        For Each client As RASAPIData.clientData In RetrieveList
             If RetrieveSelection = client.id + " - " + client.companyName Then
                 username.Text = client.id
                 password.Text = client.password
@@ -331,10 +329,7 @@ Partial Class mainFormFirm
             ' Unlike RefreshcbRetrieves, this logs in on its own when no token is held. It does
             ' not set RASAPI_LoggedIn.
             If LoginToken = "" Then
-                Dim LoginDta As New Class1.loginDta
-
-                LoginDta = r.APILogin(_strUsername, _strPassword)
-                LoginToken = LoginDta.tokenString
+                LoginToken = r.APILogin(_strUsername, _strPassword).tokenString
             End If
 
             SendList = r.ClientSends(LoginToken)
@@ -345,7 +340,7 @@ Partial Class mainFormFirm
             Else
                 cbSends.Items.Add("Select a Pending Client ...")
 
-                For Each client As Class1.clientData In SendList
+                For Each client As RASAPIData.clientData In SendList
                     cbSends.Items.Add(client.id + " - " + client.companyName)
                 Next
             End If
@@ -371,7 +366,7 @@ Partial Class mainFormFirm
 
         ' The loop does not stop at a match. When two clients show the same text, the last one in
         ' the list wins.
-        For Each client As Class1.clientData In SendList
+        For Each client As RASAPIData.clientData In SendList
             If SendSelection = client.id + " - " + client.companyName Then
                 username.Text = client.id
                 password.Text = client.password

@@ -98,8 +98,8 @@ Partial Friend Class mainFormFirm
     ''' The two client lists start empty, because Load selects item 0 of cbRetrieves and cbSends
     ''' before any login and their change handlers walk them; FullClientList is Nothing until assigned.
     ''' </summary>
-    Dim RetrieveList As New List(Of Class1.clientData)
-    Dim SendList As New List(Of Class1.clientData)
+    Dim RetrieveList As New List(Of RASAPIData.clientData)
+    Dim SendList As New List(Of RASAPIData.clientData)
     Dim FullClientList As List(Of Client)
     Dim SRusername As String
 

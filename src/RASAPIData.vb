@@ -1,7 +1,7 @@
 ' Data the TransferTool web API sends back (see RASAPIInteract): the firm login's token and a pending client.
-Public Class Class1
+Public Class RASAPIData
 
-    Public Class loginDta
+    Public Class loginData
         Public Property tokenString As String
     End Class
 
