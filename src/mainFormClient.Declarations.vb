@@ -10,7 +10,7 @@ Partial Class mainFormClient
 
     'Required by the Windows Form Designer
 
-    Public WithEvents Select_Renamed As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents SelectToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents Archive As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents Storage_to_Archive As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents RestoreFromBackup As System.Windows.Forms.ToolStripMenuItem
@@ -19,7 +19,7 @@ Partial Class mainFormClient
     Public WithEvents Explore_Temp_Folder As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents TaskMgr As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents Fix_File_Permissions As System.Windows.Forms.ToolStripMenuItem
-    Public WithEvents Update As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents UpdateToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents Tool_Version As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents Utilities As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents Login As System.Windows.Forms.ToolStripMenuItem

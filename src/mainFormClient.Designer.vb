@@ -11,7 +11,7 @@ Partial Class mainFormClient
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
         Me.MainMenu1 = New System.Windows.Forms.MenuStrip()
         Me.Files = New System.Windows.Forms.ToolStripMenuItem()
-        Me.Select_Renamed = New System.Windows.Forms.ToolStripMenuItem()
+        Me.SelectToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.Archive = New System.Windows.Forms.ToolStripMenuItem()
         Me.Storage_to_Archive = New System.Windows.Forms.ToolStripMenuItem()
         Me.RestoreFromBackup = New System.Windows.Forms.ToolStripMenuItem()
@@ -23,7 +23,7 @@ Partial Class mainFormClient
         Me.TaskMgr = New System.Windows.Forms.ToolStripMenuItem()
         Me.Fix_File_Permissions = New System.Windows.Forms.ToolStripMenuItem()
         Me.DeleteTLGsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.Update = New System.Windows.Forms.ToolStripMenuItem()
+        Me.UpdateToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.Tool_Version = New System.Windows.Forms.ToolStripMenuItem()
         Me.Login = New System.Windows.Forms.ToolStripMenuItem()
         Me.btnFavFolders = New System.Windows.Forms.Button()
@@ -155,16 +155,16 @@ Partial Class mainFormClient
         '
         'Files
         '
-        Me.Files.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Select_Renamed, Me.Archive, Me.Storage_to_Archive, Me.RestoreFromBackup, Me.SearchToolStripMenuItem})
+        Me.Files.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.SelectToolStripMenuItem, Me.Archive, Me.Storage_to_Archive, Me.RestoreFromBackup, Me.SearchToolStripMenuItem})
         Me.Files.Name = "Files"
         Me.Files.Size = New System.Drawing.Size(42, 20)
         Me.Files.Text = "Files"
         '
-        'Select_Renamed
+        'SelectToolStripMenuItem
         '
-        Me.Select_Renamed.Name = "Select_Renamed"
-        Me.Select_Renamed.Size = New System.Drawing.Size(171, 22)
-        Me.Select_Renamed.Text = "Select"
+        Me.SelectToolStripMenuItem.Name = "SelectToolStripMenuItem"
+        Me.SelectToolStripMenuItem.Size = New System.Drawing.Size(171, 22)
+        Me.SelectToolStripMenuItem.Text = "Select"
         '
         'Archive
         '
@@ -192,7 +192,7 @@ Partial Class mainFormClient
         '
         'Utilities
         '
-        Me.Utilities.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ReconfigureToolStripMenuItem, Me.Explore_Transfer_Folder, Me.Explore_Temp_Folder, Me.TaskMgr, Me.Fix_File_Permissions, Me.DeleteTLGsToolStripMenuItem, Me.Update, Me.Tool_Version})
+        Me.Utilities.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ReconfigureToolStripMenuItem, Me.Explore_Transfer_Folder, Me.Explore_Temp_Folder, Me.TaskMgr, Me.Fix_File_Permissions, Me.DeleteTLGsToolStripMenuItem, Me.UpdateToolStripMenuItem, Me.Tool_Version})
         Me.Utilities.Name = "Utilities"
         Me.Utilities.Size = New System.Drawing.Size(58, 20)
         Me.Utilities.Text = "Utilities"
@@ -233,11 +233,11 @@ Partial Class mainFormClient
         Me.DeleteTLGsToolStripMenuItem.Size = New System.Drawing.Size(193, 22)
         Me.DeleteTLGsToolStripMenuItem.Text = "Delete TLGs"
         '
-        'Update
+        'UpdateToolStripMenuItem
         '
-        Me.Update.Name = "Update"
-        Me.Update.Size = New System.Drawing.Size(193, 22)
-        Me.Update.Text = "Update"
+        Me.UpdateToolStripMenuItem.Name = "UpdateToolStripMenuItem"
+        Me.UpdateToolStripMenuItem.Size = New System.Drawing.Size(193, 22)
+        Me.UpdateToolStripMenuItem.Text = "Update"
         '
         'Tool_Version
         '

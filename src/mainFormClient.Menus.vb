@@ -28,7 +28,7 @@ Partial Class mainFormClient
                                   "while a transfer is in progress")
         End If
     End Sub
-    Public Sub Update_Click(eventSender As Object, eventArgs As EventArgs) Handles Update.Click
+    Public Sub UpdateToolStripMenuItem_Click(eventSender As Object, eventArgs As EventArgs) Handles UpdateToolStripMenuItem.Click
         OpenWebPage("https://clients.portal.example/ClientsAndFirms/Clients/UpdateTool/" & gUser)
     End Sub
     Private Sub ShowFullStatusBox(sender As Object, e As EventArgs) Handles statusBox.DoubleClick

@@ -664,7 +664,7 @@ Partial Class mainFormClient
 
     End Sub
 	
-    Public Sub Select_Renamed_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles Select_Renamed.Click
+    Public Sub SelectToolStripMenuItem_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles SelectToolStripMenuItem.Click
 
         '644 => The Select Transfer Files screen cannot be used when the utility is doing an outbound transfer.
 

@@ -13,7 +13,7 @@ Partial Class mainFormFirm
 		Me.TaskMgr = New System.Windows.Forms.ToolStripMenuItem
 		Me.Remove_Encrypted_Passwords = New System.Windows.Forms.ToolStripMenuItem
 		Me.ShowClientIDPasswordEntry = New System.Windows.Forms.ToolStripMenuItem
-		Me.Update_Renamed = New System.Windows.Forms.ToolStripMenuItem
+		Me.UpdateToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
 		Me.Tool_Version = New System.Windows.Forms.ToolStripMenuItem
 		Me.Instructions = New System.Windows.Forms.ToolStripMenuItem
 		Me.username = New System.Windows.Forms.TextBox()
@@ -164,7 +164,7 @@ Partial Class mainFormFirm
 		'
 		'Utilities
 		'
-		Me.Utilities.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Explore_Temp_Folder, Me.Explore_Tool_Folder, Me.TaskMgr, Me.Remove_Encrypted_Passwords, Me.ShowClientIDPasswordEntry, Me.Update_Renamed, Me.Tool_Version})
+		Me.Utilities.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Explore_Temp_Folder, Me.Explore_Tool_Folder, Me.TaskMgr, Me.Remove_Encrypted_Passwords, Me.ShowClientIDPasswordEntry, Me.UpdateToolStripMenuItem, Me.Tool_Version})
 		Me.Utilities.Name = "Utilities"
 		Me.Utilities.Size = New System.Drawing.Size(58, 20)
 		Me.Utilities.Text = "Utilities"
@@ -199,11 +199,11 @@ Partial Class mainFormFirm
 		Me.ShowClientIDPasswordEntry.Size = New System.Drawing.Size(236, 22)
 		Me.ShowClientIDPasswordEntry.Text = "Show Client ID/Password Entry"
 		'
-		'Update_Renamed
+		'UpdateToolStripMenuItem
 		'
-		Me.Update_Renamed.Name = "Update_Renamed"
-		Me.Update_Renamed.Size = New System.Drawing.Size(236, 22)
-		Me.Update_Renamed.Text = "Update"
+		Me.UpdateToolStripMenuItem.Name = "UpdateToolStripMenuItem"
+		Me.UpdateToolStripMenuItem.Size = New System.Drawing.Size(236, 22)
+		Me.UpdateToolStripMenuItem.Text = "Update"
 		'
 		'Tool_Version
 		'

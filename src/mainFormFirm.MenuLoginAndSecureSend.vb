@@ -6,7 +6,7 @@ Partial Class mainFormFirm
 
     Public WithEvents Explore_Tool_Folder As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents TaskMgr As System.Windows.Forms.ToolStripMenuItem
-    Public WithEvents Update_Renamed As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents UpdateToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents Instructions As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents lblClientID As System.Windows.Forms.Label
     Public WithEvents lblClientPwd As System.Windows.Forms.Label
@@ -173,7 +173,7 @@ Partial Class mainFormFirm
         MyMessageBox.ShowBox("Build: " + BuildDate + vbLf + "Compile Date: " + CompileDate)
     End Sub
 
-    Public Sub Update_Renamed_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Update_Renamed.Click
+    Public Sub UpdateToolStripMenuItem_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles UpdateToolStripMenuItem.Click
         OpenWebPage("https://www.service.example/downloadfiles/SyncFirmSetup.exe")
     End Sub
 
@@ -404,7 +404,7 @@ Partial Class mainFormFirm
         tabGlobalRASControl.Controls.Remove(tabGlobalDesktopSharing)
         TaskMgr.Visible = False
         Explore_Tool_Folder.Visible = False
-        Update_Renamed.Visible = False
+        UpdateToolStripMenuItem.Visible = False
     End Sub
 
     Private Sub btnSecureSend_Click(sender As Object, e As EventArgs) Handles btnSecureSend.Click

@@ -29,7 +29,7 @@ Partial Class mainFormRemote
 	Public WithEvents Send_Log As System.Windows.Forms.ToolStripMenuItem
 	Public WithEvents NV_Client As System.Windows.Forms.ToolStripMenuItem
 	Public WithEvents Splash_Client As System.Windows.Forms.ToolStripMenuItem
-	Public WithEvents Update_Renamed As System.Windows.Forms.ToolStripMenuItem
+	Public WithEvents UpdateToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
 	Public WithEvents Tool_Version As System.Windows.Forms.ToolStripMenuItem
 	Public WithEvents Utilities As System.Windows.Forms.ToolStripMenuItem
 	Public WithEvents Test_Transfer_Port As System.Windows.Forms.ToolStripMenuItem
@@ -69,7 +69,7 @@ Partial Class mainFormRemote
         Me.Send_Log = New System.Windows.Forms.ToolStripMenuItem()
         Me.NV_Client = New System.Windows.Forms.ToolStripMenuItem()
         Me.Splash_Client = New System.Windows.Forms.ToolStripMenuItem()
-        Me.Update_Renamed = New System.Windows.Forms.ToolStripMenuItem()
+        Me.UpdateToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.Tool_Version = New System.Windows.Forms.ToolStripMenuItem()
         Me.Port_Tests = New System.Windows.Forms.ToolStripMenuItem()
         Me.Test_Transfer_Port = New System.Windows.Forms.ToolStripMenuItem()
@@ -122,7 +122,7 @@ Partial Class mainFormRemote
         '
         'Utilities
         '
-        Me.Utilities.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Reconfigure, Me.Explore_RAS_Folders, Me.Explore_Temp_Folder, Me.TaskMgr, Me.Internet_Speed_Test, Me.Send_Log, Me.NV_Client, Me.Splash_Client, Me.Update_Renamed, Me.Tool_Version})
+        Me.Utilities.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Reconfigure, Me.Explore_RAS_Folders, Me.Explore_Temp_Folder, Me.TaskMgr, Me.Internet_Speed_Test, Me.Send_Log, Me.NV_Client, Me.Splash_Client, Me.UpdateToolStripMenuItem, Me.Tool_Version})
         Me.Utilities.Name = "Utilities"
         Me.Utilities.Size = New System.Drawing.Size(58, 20)
         Me.Utilities.Text = "Utilities"
@@ -175,11 +175,11 @@ Partial Class mainFormRemote
         Me.Splash_Client.Size = New System.Drawing.Size(227, 22)
         Me.Splash_Client.Text = "Launch Splashtop Client"
         '
-        'Update_Renamed
+        'UpdateToolStripMenuItem
         '
-        Me.Update_Renamed.Name = "Update_Renamed"
-        Me.Update_Renamed.Size = New System.Drawing.Size(227, 22)
-        Me.Update_Renamed.Text = "Update"
+        Me.UpdateToolStripMenuItem.Name = "UpdateToolStripMenuItem"
+        Me.UpdateToolStripMenuItem.Size = New System.Drawing.Size(227, 22)
+        Me.UpdateToolStripMenuItem.Text = "Update"
         '
         'Tool_Version
         '

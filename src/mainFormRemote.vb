@@ -777,7 +777,7 @@ Friend Class mainFormRemote
 
     End Sub
 
-    Public Sub Update_Renamed_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Update_Renamed.Click
+    Public Sub UpdateToolStripMenuItem_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles UpdateToolStripMenuItem.Click
         OpenWebPage("http://www.syncservice.example/downloadfiles/SyncSecondarySetup.exe")
     End Sub
 

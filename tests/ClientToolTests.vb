@@ -55,7 +55,7 @@ Public Class ClientToolTests
                    Assert.Contains("STPrinter.exe", Launched("STPrinter.exe"))
                    Assert.Equal("", Shown())
                    For Each page As String() In {({"btnSupportSpeedTest", "https://www.speedtest.net"}), ({"btnSupportTicket", "https://clients.selrinix.example/ClientsAndFirms/Clients/OpenTicket/1001"}),
-                                                 ({"Login", "https://clients.portal.example/ClientsAndFirms/Clients/LoginPage/1001"}), ({"Update", "https://clients.portal.example/ClientsAndFirms/Clients/UpdateTool/1001"})}
+                                                 ({"Login", "https://clients.portal.example/ClientsAndFirms/Clients/LoginPage/1001"}), ({"UpdateToolStripMenuItem", "https://clients.portal.example/ClientsAndFirms/Clients/UpdateTool/1001"})}
                        Opened(Of MyMessageBox)()?.Dispose()
                        Click(client, page(0))
                        Assert.Contains(Shown(), {"", "Could not start " & page(1)})
@@ -69,7 +69,7 @@ Public Class ClientToolTests
         Ui.Run(Sub()
                    Dim client As mainFormClient = StartClient({"books.qbw"})
                    NoClick = 1
-                   For Each item As String In {"btnReconfigure", "ReconfigureToolStripMenuItem", "Select_Renamed", "Archive", "Storage_to_Archive", "RestoreFromBackup"}
+                   For Each item As String In {"btnReconfigure", "ReconfigureToolStripMenuItem", "SelectToolStripMenuItem", "Archive", "Storage_to_Archive", "RestoreFromBackup"}
                        Click(client, item)
                        Assert.Equal(Refused, Shown())
                        Opened(Of MyMessageBox).Dispose()
@@ -102,7 +102,7 @@ Public Class ClientToolTests
         Ui.Run(Sub()
                    Dim client As mainFormClient = StartClient({"books.qbw"})
                    Dim outside As String = MakeFiles(Path.Combine(Work, "elsewhere"), {"ledger.xlsx"})
-                   Click(client, "Select_Renamed")
+                   Click(client, "SelectToolStripMenuItem")
                    Dim chooser As selectFiles = Opened(Of selectFiles)()
                    chooser.lstFiles.Items.Add(Path.Combine(outside, "ledger.xlsx"))
                    Click(chooser, "btnCopy")
