@@ -49,7 +49,7 @@ Partial Class mainFormFirm
 		Me.btnTransferRetrieveData = New System.Windows.Forms.Button
 		Me.tabGlobalSupport = New System.Windows.Forms.TabPage
 		Me.gbLogin = New System.Windows.Forms.Panel
-		Me.TextBox1 = New System.Windows.Forms.Label
+		Me.txtLogin = New System.Windows.Forms.Label
 		Me.btnLogin = New System.Windows.Forms.Button
 		Me.gbRASMgmt = New System.Windows.Forms.Panel
 		Me.txtRASMgmt = New System.Windows.Forms.Label
@@ -75,9 +75,9 @@ Partial Class mainFormFirm
 		Me.tabGlobalDesktopSharing = New System.Windows.Forms.TabPage
 		Me.Panel2 = New System.Windows.Forms.Panel
 		Me.btnNVClient = New System.Windows.Forms.Button
-		Me.TextBox5 = New System.Windows.Forms.Label
+		Me.txtNVClient = New System.Windows.Forms.Label
 		Me.Panel1 = New System.Windows.Forms.Panel
-		Me.TextBox4 = New System.Windows.Forms.Label
+		Me.txtSplashClient = New System.Windows.Forms.Label
 		Me.btnSplashClient = New System.Windows.Forms.Button
 		Me.gbDesktopNetviewer = New System.Windows.Forms.Panel
 		Me.txtDesktopNetviewer = New System.Windows.Forms.Label
@@ -88,8 +88,8 @@ Partial Class mainFormFirm
 		Me.tabGlobalSecureSend = New System.Windows.Forms.TabPage
 		Me.txtExploreFolders2 = New System.Windows.Forms.Label
 		Me.btnTransferExploreFolders2 = New System.Windows.Forms.Button
-		Me.TextBox3 = New System.Windows.Forms.Label
-		Me.TextBox2 = New System.Windows.Forms.Label
+		Me.txtSecureRetrieveClient = New System.Windows.Forms.Label
+		Me.txtSecureRetrieve = New System.Windows.Forms.Label
 		Me.btnDownload = New System.Windows.Forms.Button()
 		Me.btnRefresh = New System.Windows.Forms.Button
 		Me.tabGlobalSSToClient = New System.Windows.Forms.TabPage
@@ -671,21 +671,21 @@ Partial Class mainFormFirm
 		'gbLogin
 		'
 		Me.gbLogin.Anchor = System.Windows.Forms.AnchorStyles.Top
-		Me.gbLogin.Controls.Add(Me.TextBox1)
+		Me.gbLogin.Controls.Add(Me.txtLogin)
 		Me.gbLogin.Controls.Add(Me.btnLogin)
 		Me.gbLogin.Location = New System.Drawing.Point(445, 9)
 		Me.gbLogin.Name = "gbLogin"
 		Me.gbLogin.Size = New System.Drawing.Size(380, 120)
 		Me.gbLogin.TabIndex = 25
 		'
-		'TextBox1
+		'txtLogin
 		'
-		Me.TextBox1.BackColor = System.Drawing.Color.White
-		Me.TextBox1.Location = New System.Drawing.Point(184, 40)
-		Me.TextBox1.Name = "TextBox1"
-		Me.TextBox1.Size = New System.Drawing.Size(190, 40)
-		Me.TextBox1.TabIndex = 2
-		Me.TextBox1.Text = "Your username and password is not stored."
+		Me.txtLogin.BackColor = System.Drawing.Color.White
+		Me.txtLogin.Location = New System.Drawing.Point(184, 40)
+		Me.txtLogin.Name = "txtLogin"
+		Me.txtLogin.Size = New System.Drawing.Size(190, 40)
+		Me.txtLogin.TabIndex = 2
+		Me.txtLogin.Text = "Your username and password is not stored."
 		'
 		'btnLogin
 		'
@@ -959,7 +959,7 @@ Partial Class mainFormFirm
 		'
 		Me.Panel2.Anchor = System.Windows.Forms.AnchorStyles.Top
 		Me.Panel2.Controls.Add(Me.btnNVClient)
-		Me.Panel2.Controls.Add(Me.TextBox5)
+		Me.Panel2.Controls.Add(Me.txtNVClient)
 		Me.Panel2.Location = New System.Drawing.Point(60, 440)
 		Me.Panel2.Name = "Panel2"
 		Me.Panel2.Size = New System.Drawing.Size(776, 120)
@@ -983,33 +983,33 @@ Partial Class mainFormFirm
 		Me.btnNVClient.TextAlign = System.Drawing.ContentAlignment.TopCenter
 		Me.btnNVClient.UseVisualStyleBackColor = False
 		'
-		'TextBox5
+		'txtNVClient
 		'
-		Me.TextBox5.BackColor = System.Drawing.Color.White
-		Me.TextBox5.Location = New System.Drawing.Point(210, 52)
-		Me.TextBox5.Name = "TextBox5"
-		Me.TextBox5.Size = New System.Drawing.Size(500, 24)
-		Me.TextBox5.TabIndex = 1
-		Me.TextBox5.Text = "If you need someone else in your firm to see your screen."
+		Me.txtNVClient.BackColor = System.Drawing.Color.White
+		Me.txtNVClient.Location = New System.Drawing.Point(210, 52)
+		Me.txtNVClient.Name = "txtNVClient"
+		Me.txtNVClient.Size = New System.Drawing.Size(500, 24)
+		Me.txtNVClient.TabIndex = 1
+		Me.txtNVClient.Text = "If you need someone else in your firm to see your screen."
 		'
 		'Panel1
 		'
 		Me.Panel1.Anchor = System.Windows.Forms.AnchorStyles.Top
-		Me.Panel1.Controls.Add(Me.TextBox4)
+		Me.Panel1.Controls.Add(Me.txtSplashClient)
 		Me.Panel1.Controls.Add(Me.btnSplashClient)
 		Me.Panel1.Location = New System.Drawing.Point(60, 300)
 		Me.Panel1.Name = "Panel1"
 		Me.Panel1.Size = New System.Drawing.Size(776, 120)
 		Me.Panel1.TabIndex = 6
 		'
-		'TextBox4
+		'txtSplashClient
 		'
-		Me.TextBox4.BackColor = System.Drawing.Color.White
-		Me.TextBox4.Location = New System.Drawing.Point(210, 52)
-		Me.TextBox4.Name = "TextBox4"
-		Me.TextBox4.Size = New System.Drawing.Size(500, 24)
-		Me.TextBox4.TabIndex = 1
-		Me.TextBox4.Text = "If you need someone else in your firm to see your screen."
+		Me.txtSplashClient.BackColor = System.Drawing.Color.White
+		Me.txtSplashClient.Location = New System.Drawing.Point(210, 52)
+		Me.txtSplashClient.Name = "txtSplashClient"
+		Me.txtSplashClient.Size = New System.Drawing.Size(500, 24)
+		Me.txtSplashClient.TabIndex = 1
+		Me.txtSplashClient.Text = "If you need someone else in your firm to see your screen."
 		'
 		'btnSplashClient
 		'
@@ -1108,8 +1108,8 @@ Partial Class mainFormFirm
 		Me.tabGlobalSecureSend.BackColor = System.Drawing.Color.White
 		Me.tabGlobalSecureSend.Controls.Add(Me.txtExploreFolders2)
 		Me.tabGlobalSecureSend.Controls.Add(Me.btnTransferExploreFolders2)
-		Me.tabGlobalSecureSend.Controls.Add(Me.TextBox3)
-		Me.tabGlobalSecureSend.Controls.Add(Me.TextBox2)
+		Me.tabGlobalSecureSend.Controls.Add(Me.txtSecureRetrieveClient)
+		Me.tabGlobalSecureSend.Controls.Add(Me.txtSecureRetrieve)
 		Me.tabGlobalSecureSend.Controls.Add(Me.cboClients)
 		Me.tabGlobalSecureSend.Controls.Add(Me.btnDownload)
 		Me.tabGlobalSecureSend.Controls.Add(Me.btnRefresh)
@@ -1146,23 +1146,23 @@ Partial Class mainFormFirm
 		Me.btnTransferExploreFolders2.TextAlign = System.Drawing.ContentAlignment.TopCenter
 		Me.btnTransferExploreFolders2.UseVisualStyleBackColor = False
 		'
-		'TextBox3
+		'txtSecureRetrieveClient
 		'
-		Me.TextBox3.BackColor = System.Drawing.Color.White
-		Me.TextBox3.Location = New System.Drawing.Point(186, 41)
-		Me.TextBox3.Name = "TextBox3"
-		Me.TextBox3.Size = New System.Drawing.Size(508, 20)
-		Me.TextBox3.TabIndex = 28
-		Me.TextBox3.Text = "You can choose a client to retrieve secure documents from the drop down."
+		Me.txtSecureRetrieveClient.BackColor = System.Drawing.Color.White
+		Me.txtSecureRetrieveClient.Location = New System.Drawing.Point(186, 41)
+		Me.txtSecureRetrieveClient.Name = "txtSecureRetrieveClient"
+		Me.txtSecureRetrieveClient.Size = New System.Drawing.Size(508, 20)
+		Me.txtSecureRetrieveClient.TabIndex = 28
+		Me.txtSecureRetrieveClient.Text = "You can choose a client to retrieve secure documents from the drop down."
 		'
-		'TextBox2
+		'txtSecureRetrieve
 		'
-		Me.TextBox2.BackColor = System.Drawing.Color.White
-		Me.TextBox2.Location = New System.Drawing.Point(353, 144)
-		Me.TextBox2.Name = "TextBox2"
-		Me.TextBox2.Size = New System.Drawing.Size(353, 32)
-		Me.TextBox2.TabIndex = 27
-		Me.TextBox2.Text = "Securely receive encrypted PDFs, Excel files, Word docs, IIF files, and text files" & _
+		Me.txtSecureRetrieve.BackColor = System.Drawing.Color.White
+		Me.txtSecureRetrieve.Location = New System.Drawing.Point(353, 144)
+		Me.txtSecureRetrieve.Name = "txtSecureRetrieve"
+		Me.txtSecureRetrieve.Size = New System.Drawing.Size(353, 32)
+		Me.txtSecureRetrieve.TabIndex = 27
+		Me.txtSecureRetrieve.Text = "Securely receive encrypted PDFs, Excel files, Word docs, IIF files, and text files" & _
 			" from your clients."
 		'
 		'btnDownload

@@ -9,9 +9,9 @@ Partial Friend Class mainFormFirm
     Private WithEvents cbSends As System.Windows.Forms.ComboBox
     Private WithEvents gbLogin As System.Windows.Forms.Panel
     Private WithEvents Panel2 As System.Windows.Forms.Panel
-    Private WithEvents TextBox5 As System.Windows.Forms.Label
+    Private WithEvents txtNVClient As System.Windows.Forms.Label
     Private WithEvents Panel1 As System.Windows.Forms.Panel
-    Private WithEvents TextBox4 As System.Windows.Forms.Label
+    Private WithEvents txtSplashClient As System.Windows.Forms.Label
     Private WithEvents txtExploreFolders2 As System.Windows.Forms.Label
     Private WithEvents btnTransferExploreFolders2 As System.Windows.Forms.Button
     Private WithEvents groupBoxSS1 As System.Windows.Forms.Panel

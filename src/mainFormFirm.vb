@@ -70,16 +70,12 @@ Partial Friend Class mainFormFirm
     Friend WithEvents btnRefreshcbRetrieves As Button
     Friend WithEvents btnRefreshcbSends As Button
     Friend WithEvents btnLogin As Button
-    ''' <summary>
-    ''' Typed as Label despite the TextBox name, so users cannot edit its text. TextBox2 to TextBox5
-    ''' below are Labels in the same way.
-    ''' </summary>
-    Friend WithEvents TextBox1 As Label
+    Friend WithEvents txtLogin As Label
     Friend WithEvents RASLogo As PictureBox
     Friend WithEvents lblFileProgress As Label
     Friend WithEvents gbSupportSpeedTest As Panel
-    Friend WithEvents TextBox3 As Label
-    Friend WithEvents TextBox2 As Label
+    Friend WithEvents txtSecureRetrieveClient As Label
+    Friend WithEvents txtSecureRetrieve As Label
     Friend WithEvents btnSplashClient As Button
     Friend WithEvents tabGlobalSSToClient As TabPage
     Friend WithEvents TableLayoutPanel1 As TableLayoutPanel
