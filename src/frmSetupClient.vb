@@ -9,8 +9,6 @@ Partial Friend Class frmSetupClient
     ''' port. ShowBox reads them back in the same order.
     ''' </summary>
     Private Sub btnSave_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnSave.Click
-        Dim configLine As String
-
         Dim cfgFile As String
         If (user.Text = "") Then
             MyMessageBox.ShowBox("You must put in the User ID")
@@ -27,10 +25,8 @@ Partial Friend Class frmSetupClient
             outputFile.WriteLine(user.Text)
             outputFile.WriteLine(directory.Text)
             ' Both lists need a selected item here; ShowBox always selects one in each.
-            configLine = ListFilesToSend.SelectedItem.ToString()
-            outputFile.WriteLine(configLine)
-            configLine = ListPort.SelectedItem.ToString()
-            outputFile.WriteLine(configLine)
+            outputFile.WriteLine(ListFilesToSend.SelectedItem.ToString())
+            outputFile.WriteLine(ListPort.SelectedItem.ToString())
         End Using
 
         Call GlobalFunctions.MakeFolder(directory.Text)

@@ -26,7 +26,7 @@ Friend Class frmSetupFirm
         Application.Restart()
     End Sub
 
-    Private Sub btwCancel_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(eventSender As System.Object, eventArgs As System.EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
@@ -40,19 +40,14 @@ Friend Class frmSetupFirm
     End Sub
 
     Public Sub ShowBox()
-        Dim ASTFolder As String
-        Dim backupfolder As String
-        Dim reviewfolder As String
-        Dim workfolder As String
-
         If File.Exists(My.Application.Info.DirectoryPath & "\acremote.cfg") Then 'acremote.cfg
             Dim cfg_file As String
             cfg_file = My.Application.Info.DirectoryPath & "\acremote.cfg"
             Using SR As StreamReader = File.OpenText(cfg_file)
-                Dim gDirectory As String = SR.ReadLine
+                Dim rasFolderLine As String = SR.ReadLine
                 ' Drops the "RAS Folder=" prefix by length: "RAS Folder=c:\remote" is 20
                 ' characters, less 11 leaves "c:\remote".
-                RASFolderField.Text = Microsoft.VisualBasic.Right(gDirectory, Len(gDirectory) - Len("RAS Folder="))
+                RASFolderField.Text = Microsoft.VisualBasic.Right(rasFolderLine, Len(rasFolderLine) - Len("RAS Folder="))
                 Dim ListPortString = SR.ReadLine
                 ' A saved port that is not one of the three items, or no port line, selects the
                 ' first item, as when there is no file, so Save always has a port to write.
@@ -64,15 +59,6 @@ Friend Class frmSetupFirm
         Else
             ListPort.SetSelected(0, True)
         End If
-
-
-        ASTFolder = RASFolderField.Text
-        If VB.Right(ASTFolder, 2) = ":\" Then
-            ASTFolder = VB.Left(ASTFolder, Len(ASTFolder) - 1)
-        End If
-        backupfolder = ASTFolder & "\backup"
-        reviewfolder = ASTFolder & "\review"
-        workfolder = ASTFolder & "\work"
 
         Me.Show()
     End Sub
