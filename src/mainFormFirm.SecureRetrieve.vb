@@ -70,18 +70,14 @@ Partial Friend Class mainFormFirm
             Case Else
                 state = "Unknown state: " & e.state.ToString()
         End Select
-        Dim msg As String
         If state = "SendingCopy" Then
             ' no logging, just users screen
         Else
-            msg = DateTime.Now.ToString + " (" + state + ") File: " + e.filename + " Message: " + e.progressMessage + " Bytes: " + e.bytesTransferred.ToString()
-            WriteFileLog(msg)
+            WriteFileLog(DateTime.Now.ToString + " (" + state + ") File: " + e.filename + " Message: " + e.progressMessage + " Bytes: " + e.bytesTransferred.ToString())
         End If
         If e.state = SyncClientLib.State.stComplete Then
-            msg = "--------------- END ---------------"
-            WriteFileLog(msg)
-            msg = ""
-            WriteFileLog(msg)
+            WriteFileLog("--------------- END ---------------")
+            WriteFileLog("")
         End If
         If e.state = SyncClientLib.State.stStart Then
         ElseIf e.state = SyncClientLib.State.stGenerating Then

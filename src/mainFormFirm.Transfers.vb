@@ -8,7 +8,6 @@ Partial Friend Class mainFormFirm
 
     Public Sub FirmFROM()
         'Get updates from client to firm
-        Dim s As String
         Try
             Dim SyncSource As String
 
@@ -25,8 +24,7 @@ Partial Friend Class mainFormFirm
             AxRAClient1.Password = gPassword
 
             rsyncError = False
-            s = "FirmFROM 1"
-            WriteFileLog(s)
+            WriteFileLog("FirmFROM 1")
 
             'Are we setup
             If Not Directory.Exists(RASFolder) Then
@@ -54,26 +52,22 @@ Partial Friend Class mainFormFirm
             ' SendOnly takes precedence over ClientTo and FirmToOffice. When it is set, only
             ' review data is pulled and the working-data flags are left for a later retrieve.
             If aAPI.GetFlag("SendOnly", gUser) = 1 Then
-                s = "FirmFROM 2"
-                WriteFileLog(s)
+                WriteFileLog("FirmFROM 2")
                 gReview = 1
             Else
                 Dim errorInFROM As Integer
                 errorInFROM = 1
 
                 If aAPI.GetFlag("ClientTo", gUser) = 1 Then
-                    s = "FirmFROM 3"
-                    WriteFileLog(s)
+                    WriteFileLog("FirmFROM 3")
                     errorInFROM = 0
                 ElseIf aAPI.GetFlag("FirmToOffice", gUser) = 1 Then
-                    s = "FirmFROM 4"
-                    WriteFileLog(s)
+                    WriteFileLog("FirmFROM 4")
                     errorInFROM = 0
                     gVerify = 1
                 End If
 
-                s = "FirmFROM 5"
-                WriteFileLog(s)
+                WriteFileLog("FirmFROM 5")
 
                 ' Neither incoming flag is set, so there is nothing to receive. This exits before
                 ' any folder is touched.
@@ -87,11 +81,9 @@ Partial Friend Class mainFormFirm
 
             DisplayMessage = Message4
 
-            s = "firminfo.txt"
-            PutFirmInfoTxt(s)
+            PutFirmInfoTxt("firminfo.txt")
 
-            s = "FirmFROM 6"
-            WriteFileLog(s)
+            WriteFileLog("FirmFROM 6")
 
             Dim DFolder As String
 
@@ -114,18 +106,15 @@ Partial Friend Class mainFormFirm
 
                 DFolder = ChooseSyncFolder()
 
-                s = "SyncDirectory = " & CStr(DFolder)
-                WriteFileLog(s)
+                WriteFileLog("SyncDirectory = " & DFolder)
 
-                s = "PullDirectory = " & gReviewDirectory & "\" & gUser
-                WriteFileLog(s)
+                WriteFileLog("PullDirectory = " & gReviewDirectory & "\" & gUser)
 
                 AxRAClient1.SyncDirectory = DFolder
                 AxRAClient1.PullDirectory = gReviewDirectory & "\" & gUser
                 AxRAClient1.Pull(SyncSource)
 
-                s = "FirmFROM 7"
-                WriteFileLog(s)
+                WriteFileLog("FirmFROM 7")
 
                 rsyncProcessing = True
                 ' The loop ends only when rsyncProcessing is set False outside this method.
@@ -177,27 +166,22 @@ Partial Friend Class mainFormFirm
                 'Check for already moved live files
                 CheckForLiveFiles(gBackupDirectory & "\" & gUser & "\fromclient\", "FirmTo")
 
-                s = "FirmFROM 8"
-                WriteFileLog(s)
+                WriteFileLog("FirmFROM 8")
 
                 DFolder = ChooseSyncFolder()
 
-                s = "FirmFROM 9"
-                WriteFileLog(s)
+                WriteFileLog("FirmFROM 9")
 
-                s = "SyncDirectory = " & CStr(DFolder)
-                WriteFileLog(s)
+                WriteFileLog("SyncDirectory = " & DFolder)
 
-                s = "PullDirectory = " & gDirectory & "\" & gUser
-                WriteFileLog(s)
+                WriteFileLog("PullDirectory = " & gDirectory & "\" & gUser)
 
                 SyncSource = "FRWD"
                 AxRAClient1.SyncDirectory = DFolder
                 AxRAClient1.PullDirectory = gDirectory & "\" & gUser
                 AxRAClient1.Pull(SyncSource)
 
-                s = "FirmFROM 10"
-                WriteFileLog(s)
+                WriteFileLog("FirmFROM 10")
 
                 rsyncProcessing = True
                 While rsyncProcessing
@@ -213,7 +197,7 @@ Partial Friend Class mainFormFirm
                     If TransferDisconnected = 1 Then DisplayMessage = Message4
                     If VerifyClosed = 1 Then DisplayMessage = Message5
 
-                    AddMessage((DisplayMessage))
+                    AddMessage(DisplayMessage)
                     Exit Sub
                 End If
 
@@ -221,8 +205,7 @@ Partial Friend Class mainFormFirm
             End If
 
             If gReview = 1 Then
-                s = "FirmFROM 11"
-                WriteFileLog(s)
+                WriteFileLog("FirmFROM 11")
 
                 ' SendOnly is cleared only after a successful pull. A failed pull leaves it set,
                 ' so the next retrieve tries the review download again.
@@ -240,17 +223,14 @@ Partial Friend Class mainFormFirm
                 ' was not sent yet is kept.
                 If Directory.Exists(gDirectory & "\" & gUser) AndAlso GetFilesMultipleExt(gDirectory & "\" & gUser, "*.qbw|*.dat|*.qdf").Length = 0 Then DeleteFolder(gDirectory & "\" & gUser)
 
-                s = "FirmFROM 12"
-                WriteFileLog(s)
+                WriteFileLog("FirmFROM 12")
 
             Else
-                s = "FirmFROM 13"
-                WriteFileLog(s)
+                WriteFileLog("FirmFROM 13")
 
                 buildBackupDirs(gUser)
 
-                s = "FirmFROM 14"
-                WriteFileLog(s)
+                WriteFileLog("FirmFROM 14")
 
                 ' gVerify is 1 only when FirmToOffice was set. That data goes to the fromoffice
                 ' backup; client data goes to fromclient.
@@ -260,8 +240,7 @@ Partial Friend Class mainFormFirm
                     CopyFilesWithWildCard(gDirectory & "\" & gUser, gBackupDirectory & "\" & gUser & "\fromoffice\", "*.*")
                 End If
 
-                s = "FirmFROM 15"
-                WriteFileLog(s)
+                WriteFileLog("FirmFROM 15")
 
                 ' These flags are set only after the backup copy. FirmFrom = 1 is what FirmTO and
                 ' FirmTO2 require before pushing. Clearing ClientTo and FirmToOffice makes the
@@ -270,23 +249,19 @@ Partial Friend Class mainFormFirm
                 aAPI.SetFlag("ClientTo", gUser, 0)
                 aAPI.SetFlag("FirmToOffice", gUser, 0)
 
-                s = "FirmFROM 16"
-                WriteFileLog(s)
+                WriteFileLog("FirmFROM 16")
             End If
 
-            s = "FirmFROM 17"
-            WriteFileLog(s)
+            WriteFileLog("FirmFROM 17")
 
-            s = "firminfo.txt"
-            PutFirmInfoTxt(s)
+            PutFirmInfoTxt("firminfo.txt")
 
             AddMessage(Message9)
 
             RefreshcbSends()
         Catch ex As Exception
             AddMessage(DisplayMessage)
-            s = Err.Number
-            WriteFileLog(s)
+            WriteFileLog(CStr(Err.Number))
             WriteFileLog(Err.Description)
             rsyncError = True
         End Try
@@ -294,7 +269,6 @@ Partial Friend Class mainFormFirm
 
     Public Sub FirmTO()
         'Send updates from firm to client
-        Dim s As String
         Try
             Dim SyncSource As String
 
@@ -306,8 +280,7 @@ Partial Friend Class mainFormFirm
             AxRAClient1.Password = gPassword
 
             rsyncError = False
-            s = "FirmTO 1"
-            WriteFileLog(s)
+            WriteFileLog("FirmTO 1")
 
             If Not Directory.Exists(RASFolder) Then
                 MyMessageBox.ShowBox("RAS Folder Does Not Exist")
@@ -320,8 +293,7 @@ Partial Friend Class mainFormFirm
                 Exit Sub
             End If
 
-            s = "FirmTO 2"
-            WriteFileLog(s)
+            WriteFileLog("FirmTO 2")
 
             ' These leftovers are deleted, and .ptb and .qbb files moved out, before the emptiness
             ' test. A folder holding only such files then counts as having nothing to send.
@@ -360,8 +332,7 @@ Partial Friend Class mainFormFirm
             'Check for already moved live files
             CheckForLiveFiles(gBackupDirectory & "\" & gUser & "\toclient\", "FirmTo")
 
-            s = "FirmTO 3"
-            WriteFileLog(s)
+            WriteFileLog("FirmTO 3")
 
             aAPI = New RASAPIInteract
             ' FirmFrom must be 1, as set by FirmFROM. This check runs after the cleanup and moves
@@ -371,31 +342,25 @@ Partial Friend Class mainFormFirm
                 Exit Sub
             End If
 
-            s = "FirmTO 4"
-            WriteFileLog(s)
+            WriteFileLog("FirmTO 4")
 
-            s = "firminfo2.txt"
-            PutFirmInfoTxt(s)
+            PutFirmInfoTxt("firminfo2.txt")
 
-            s = "FirmTO 5"
-            WriteFileLog(s)
+            WriteFileLog("FirmTO 5")
 
             ' The Catch block shows DisplayMessage, so this value is reported if an exception
             ' happens during the push.
             DisplayMessage = Message4
 
             SyncSource = "FSTC"
-            s = "SyncDirectory = " & CStr(gDirectory & "\" & gUser)
-            WriteFileLog(s)
-            s = "PullDirectory = " & CStr(gDirectory & "\" & gUser)
-            WriteFileLog(s)
+            WriteFileLog("SyncDirectory = " & gDirectory & "\" & gUser)
+            WriteFileLog("PullDirectory = " & gDirectory & "\" & gUser)
 
             AxRAClient1.SyncDirectory = gDirectory & "\" & gUser
             AxRAClient1.PullDirectory = gDirectory & "\" & gUser
             AxRAClient1.Push(SyncSource)
 
-            s = "FirmTO 6"
-            WriteFileLog(s)
+            WriteFileLog("FirmTO 6")
 
             rsyncProcessing = True
             While rsyncProcessing
@@ -411,15 +376,14 @@ Partial Friend Class mainFormFirm
                 If TransferDisconnected = 1 Then DisplayMessage = Message4
                 If VerifyClosed = 1 Then DisplayMessage = Message5
 
-                AddMessage((DisplayMessage))
+                AddMessage(DisplayMessage)
                 Exit Sub
             End If
 
             ' The push succeeded. From here on an exception reports Message6 instead of Message4.
             DisplayMessage = Message6
 
-            s = "FirmTO 7"
-            WriteFileLog(s)
+            WriteFileLog("FirmTO 7")
 
             ' FirmTo marks the data as sent and FirmFrom = 0 blocks a second send. With
             ' FirmSendOnly set, FirmFrom goes back to 1 so a later FirmTO or FirmTO2 passes its
@@ -428,14 +392,12 @@ Partial Friend Class mainFormFirm
             aAPI.SetFlag("FirmFrom", gUser, 0)
 
             If aAPI.GetFlag("FirmSendOnly", gUser) = 1 Then
-                s = "ClientFROM FSO"
-                WriteFileLog(s)
+                WriteFileLog("ClientFROM FSO")
                 aAPI.SetFlag("FirmFrom", gUser, 1)
             End If
 
 
-            s = "FirmTO 8"
-            WriteFileLog(s)
+            WriteFileLog("FirmTO 8")
 
             ' The work folder is moved into backup before it is deleted. On failure this exits so
             ' the work folder is never removed without a backup copy.
@@ -444,13 +406,11 @@ Partial Friend Class mainFormFirm
                 Exit Sub
             End If
 
-            s = "FirmTO 9"
-            WriteFileLog(s)
+            WriteFileLog("FirmTO 9")
 
             DeleteFolder(gDirectory & "\" & gUser)
 
-            s = "FirmTO 10"
-            WriteFileLog(s)
+            WriteFileLog("FirmTO 10")
 
             ' Each round waits myDelay(3) while data files remain. It stops when the folder is
             ' gone or has no .qbw, .dat or .qdf files, and it warns and gives up when files
@@ -479,8 +439,7 @@ Partial Friend Class mainFormFirm
 
         Catch ex As Exception
             AddMessage(DisplayMessage)
-            s = Err.Number
-            WriteFileLog(s)
+            WriteFileLog(CStr(Err.Number))
             WriteFileLog(Err.Description)
             rsyncError = True
         End Try
@@ -508,7 +467,6 @@ Partial Friend Class mainFormFirm
     ''' </summary>
     Public Sub FirmTO2()
         'Send updates from firm to office
-        Dim s As String
         Try
             Dim SyncSource As String
 
@@ -574,16 +532,13 @@ Partial Friend Class mainFormFirm
                 Exit Sub
             End If
 
-            s = "firminfo2.txt"
-            PutFirmInfoTxt(s)
+            PutFirmInfoTxt("firminfo2.txt")
 
             DisplayMessage = Message4
 
             SyncSource = "FSTO"
-            s = "SyncDirectory = " & CStr(gDirectory & "\" & gUser)
-            WriteFileLog(s)
-            s = "PullDirectory = " & CStr(gDirectory & "\" & gUser)
-            WriteFileLog(s)
+            WriteFileLog("SyncDirectory = " & gDirectory & "\" & gUser)
+            WriteFileLog("PullDirectory = " & gDirectory & "\" & gUser)
 
             AxRAClient1.SyncDirectory = gDirectory & "\" & gUser
             AxRAClient1.PullDirectory = gDirectory & "\" & gUser
@@ -650,8 +605,7 @@ Partial Friend Class mainFormFirm
 
         Catch ex As Exception
             AddMessage(DisplayMessage)
-            s = Err.Number
-            WriteFileLog(s)
+            WriteFileLog(CStr(Err.Number))
             WriteFileLog(Err.Description)
             rsyncError = True
         End Try
