@@ -48,8 +48,7 @@ Friend Class mainFormRemote
 
         ' A missing folder is only reported; loading continues.
         If Not Directory.Exists(gDirectory) Then
-            Dim msg0 As Object = "RAS Folder Does Not Exist"
-            Call AddMessage(msg0)
+            Call AddMessage("RAS Folder Does Not Exist")
         End If
 
         Call UpdateRAClient()
@@ -205,32 +204,21 @@ Friend Class mainFormRemote
     ''' the Progress handler reports sync complete.
     ''' </summary>
     Public Sub FirmFROM()
-
-        Dim msg As Object
         Try
 
             Dim dbi As New RASAPIInteract
-            ' AddMessage takes its argument ByRef, so the message goes through a local and is
-            ' written back.
-            msg = Message1
-            Call AddMessage(msg)
-            Message1 = msg
-            Dim writeLogButton As String
-            writeLogButton = "FirmFROM 1"
-            Call WriteFileLog(writeLogButton)
+            Call AddMessage(Message1)
+            Call WriteFileLog("FirmFROM 1")
 
             AxRAClient1.Password = gPassword
             rsyncError = False
-            writeLogButton = "FirmFROM 2"
-            Call WriteFileLog(writeLogButton)
+            Call WriteFileLog("FirmFROM 2")
             'check for review flag
             Dim reviewFlag As Object = 0
             Dim ClientToFlag As Object = 0
-            writeLogButton = "FirmFROM 3"
-            Call WriteFileLog(writeLogButton)
+            Call WriteFileLog("FirmFROM 3")
             If dbi.GetFlag("SendOnly", gUser) = 1 Then
-                writeLogButton = "FirmFROM 4"
-                Call WriteFileLog(writeLogButton)
+                Call WriteFileLog("FirmFROM 4")
                 reviewFlag = 1
             Else
                 'check to see if  ClientTo is 1
@@ -238,16 +226,13 @@ Friend Class mainFormRemote
                 ' ClientTo=1 means working data is waiting. ClientToFlag stays 1 and stops the
                 ' retrieve when it is not.
                 If dbi.GetFlag("ClientTo", gUser) = 1 Then
-                    writeLogButton = "FirmFROM 5"
-                    Call WriteFileLog(writeLogButton)
+                    Call WriteFileLog("FirmFROM 5")
                     ClientToFlag = 0
                 End If
 
                 If ClientToFlag Then
                     'Quick get fired from them
-                    msg = Message7
-                    Call AddMessage(msg)
-                    Message7 = msg
+                    Call AddMessage(Message7)
                     Exit Sub
                 End If
             End If
@@ -255,24 +240,18 @@ Friend Class mainFormRemote
             ' Set before any transfer so the Catch block has a message to show.
             DisplayMessage = Message4
 
-            Dim sFile As String
-            sFile = "firminfo.txt"
             ' A status report goes to the server before the pull and again after it.
-            Call PutFirmInfoTxt(sFile)
+            Call PutFirmInfoTxt("firminfo.txt")
 
             If reviewFlag Then  'this has to be first
 
-                msg = "Receiving Review Data"
-                Call AddMessage(msg)
-                msg = "Downloading to " & ReviewDir
-                Call AddMessage(msg)
+                Call AddMessage("Receiving Review Data")
+                Call AddMessage("Downloading to " & ReviewDir)
                 ' Read-only flags are cleared before the pull and again after it.
                 UnMarkReadOnly(ReviewDir)
 
-                writeLogButton = "SyncDirectory = " & ReviewDir
-                Call WriteFileLog(writeLogButton)
-                writeLogButton = "PullDirectory = " & ReviewDir
-                Call WriteFileLog(writeLogButton)
+                Call WriteFileLog("SyncDirectory = " & ReviewDir)
+                Call WriteFileLog("PullDirectory = " & ReviewDir)
                 AxRAClient1.SyncDirectory = ReviewDir
                 AxRAClient1.PullDirectory = ReviewDir
 
@@ -302,9 +281,7 @@ Friend Class mainFormRemote
                     If VerifyClosed = 1 Then
                         DisplayMessage = Message5
                     End If
-                    msg = DisplayMessage
-                    Call AddMessage(msg)
-                    DisplayMessage = msg
+                    Call AddMessage(DisplayMessage)
                     Exit Sub
                 End If
 
@@ -312,20 +289,16 @@ Friend Class mainFormRemote
 
             Else
 
-                msg = "Receiving Working Data"
-                Call AddMessage(msg)
-                msg = "Downloading to " & WorkDir
-                Call AddMessage(msg)
+                Call AddMessage("Receiving Working Data")
+                Call AddMessage("Downloading to " & WorkDir)
                 UnMarkReadOnly(WorkDir)
 
                 Dim synchFolder As Object
                 ' The working pull compares against the chosen folder but writes into WorkDir.
                 synchFolder = ChooseSyncFolder()
 
-                writeLogButton = "SyncDirectory = " & synchFolder
-                Call WriteFileLog(writeLogButton)
-                writeLogButton = "PullDirectory = " & WorkDir
-                Call WriteFileLog(writeLogButton)
+                Call WriteFileLog("SyncDirectory = " & synchFolder)
+                Call WriteFileLog("PullDirectory = " & WorkDir)
                 AxRAClient1.SyncDirectory = synchFolder
                 AxRAClient1.PullDirectory = WorkDir
 
@@ -351,9 +324,7 @@ Friend Class mainFormRemote
                     If VerifyClosed = 1 Then
                         DisplayMessage = Message5
                     End If
-                    msg = DisplayMessage
-                    Call AddMessage(msg)
-                    DisplayMessage = msg
+                    Call AddMessage(DisplayMessage)
                     Exit Sub
                 End If
 
@@ -361,60 +332,44 @@ Friend Class mainFormRemote
 
             End If
 
-            writeLogButton = "FirmFROM 6"
-            Call WriteFileLog(writeLogButton)
+            Call WriteFileLog("FirmFROM 6")
 
             If reviewFlag Then
-                writeLogButton = "FirmFROM 7"
-                Call WriteFileLog(writeLogButton)
+                Call WriteFileLog("FirmFROM 7")
                 ' Clearing SendOnly makes the next Retrieve take the working-data branch.
                 dbi.SetFlag("SendOnly", gUser, 0)
-                writeLogButton = "FirmFROM 8"
-                Call WriteFileLog(writeLogButton)
+                Call WriteFileLog("FirmFROM 8")
                 'check to see if ClientTo is 1
                 If dbi.GetFlag("ClientTo", gUser) = 1 Then
                     ' Working data may also be waiting. This run pulled only review data, so a
                     ' second click is needed.
                     MyMessageBox.ShowBox("Working Data available" & vbLf & "Please click Retrieve again")
                 End If
-                writeLogButton = "FirmFROM 9"
-                Call WriteFileLog(writeLogButton)
+                Call WriteFileLog("FirmFROM 9")
             Else
-                writeLogButton = "FirmFROM 10"
-                Call WriteFileLog(writeLogButton)
+                Call WriteFileLog("FirmFROM 10")
                 ' Keeps a copy of what was received. ChooseSyncFolder reads this copy on the next
                 ' retrieve.
                 Call CopyFilesWithWildCard(WorkDir, BackupDir & "\fromclient", "*.*")
-                writeLogButton = "FirmFROM 11"
-                Call WriteFileLog(writeLogButton)
+                Call WriteFileLog("FirmFROM 11")
                 ' FirmFrom=1 is the precondition FirmTO checks before any send, and ClientTo=0
                 ' stops a repeat retrieve.
                 dbi.SetFlag("FirmFrom", gUser, 1)
                 dbi.SetFlag("ClientTo", gUser, 0)
-                writeLogButton = "FirmFROM 12"
-                Call WriteFileLog(writeLogButton)
+                Call WriteFileLog("FirmFROM 12")
             End If
 
-            writeLogButton = "FirmFROM 13"
-            Call WriteFileLog(writeLogButton)
-            sFile = "firminfo.txt"
-            Call PutFirmInfoTxt(sFile)
+            Call WriteFileLog("FirmFROM 13")
+            Call PutFirmInfoTxt("firminfo.txt")
 
-            msg = Message9
-            Call AddMessage(msg)
-            Message9 = msg
+            Call AddMessage(Message9)
 
         Catch ex As Exception
             ' Shows whatever DisplayMessage was last set to and logs the VB error. The exception
             ' is not rethrown, so the caller's NoClick reset always runs.
-            msg = DisplayMessage
-            Call AddMessage(msg)
-            DisplayMessage = msg
-            Dim writeLogButton As String
-            writeLogButton = CStr(Err.Number)
-            Call WriteFileLog(writeLogButton)
-            writeLogButton = Err.Description
-            Call WriteFileLog(writeLogButton)
+            Call AddMessage(DisplayMessage)
+            Call WriteFileLog(CStr(Err.Number))
+            Call WriteFileLog(Err.Description)
             rsyncError = True
 
         End Try
@@ -427,39 +382,31 @@ Friend Class mainFormRemote
     ''' FirmFrom=0.
     ''' </summary>
     Public Sub FirmTO()
-
-        Dim msg As Object
         Try
 
             Dim dbi As New RASAPIInteract
             Try
-                Dim excelProcesses() As Process
+                Dim qbwProcesses() As Process
                 ' Every process named qbw32 is killed and awaited before sending, so its files are
                 ' not held open. Failures here are ignored and the send goes on.
-                excelProcesses = Process.GetProcessesByName("qbw32")
-                For Each excelProcess As Process In excelProcesses
+                qbwProcesses = Process.GetProcessesByName("qbw32")
+                For Each qbwProcess As Process In qbwProcesses
                     'Wait for the process to terminate.
-                    excelProcess.Kill()
-                    excelProcess.WaitForExit()
-                Next excelProcess
+                    qbwProcess.Kill()
+                    qbwProcess.WaitForExit()
+                Next qbwProcess
             Catch exx As Exception
 
             End Try
 
-            msg = Message1
-            Call AddMessage(msg)
-            Message1 = msg
+            Call AddMessage(Message1)
 
             AxRAClient1.Password = gPassword
             rsyncError = False
-            Dim writeLogButton As String
-            writeLogButton = "FirmTo1"
-            Call WriteFileLog(writeLogButton)
+            Call WriteFileLog("FirmTo1")
 
             If Not Directory.Exists(WorkDir) Then
-                msg = Message8
-                Call AddMessage(msg)
-                Message8 = msg
+                Call AddMessage(Message8)
                 Exit Sub
             End If
             ' Counts top-level files only, with the same filter as the configured send, so an
@@ -472,40 +419,29 @@ Friend Class mainFormRemote
             End If
 
             If numFiles = 0 Then
-                msg = Message8
-                Call AddMessage(msg)
-                Message8 = msg
+                Call AddMessage(Message8)
                 Exit Sub
             End If
 
-            writeLogButton = "FirmTo2"
-            Call WriteFileLog(writeLogButton)
+            Call WriteFileLog("FirmTo2")
             'check for review flag
             If dbi.GetFlag("FirmFrom", gUser) = 0 Then
                 'Quick get fired from them
-                msg = Message7
-                Call AddMessage(msg)
-                Message7 = msg
+                Call AddMessage(Message7)
                 Exit Sub
             End If
 
-            writeLogButton = "FirmTo3"
-            Call WriteFileLog(writeLogButton)
-            Dim sFile As String
+            Call WriteFileLog("FirmTo3")
 
-            sFile = "firminfo2.txt"
-            Call PutFirmInfoTxt(sFile)
+            Call PutFirmInfoTxt("firminfo2.txt")
 
-            writeLogButton = "FirmTo4"
-            Call WriteFileLog(writeLogButton)
+            Call WriteFileLog("FirmTo4")
 
             UnMarkReadOnly(WorkDir)
             UnMarkReadOnly(BackupDir & "\toclient\")
             DisplayMessage = Message4
-            writeLogButton = "SyncDirectory = " & WorkDir
-            Call WriteFileLog(writeLogButton)
-            writeLogButton = "PullDirectory = " & WorkDir
-            Call WriteFileLog(writeLogButton)
+            Call WriteFileLog("SyncDirectory = " & WorkDir)
+            Call WriteFileLog("PullDirectory = " & WorkDir)
             AxRAClient1.SyncDirectory = WorkDir
             AxRAClient1.PullDirectory = WorkDir
 
@@ -514,8 +450,7 @@ Friend Class mainFormRemote
             rsyncProcessing = True
             AxRAClient1.Push("FSTC")
 
-            writeLogButton = "FirmTo5"
-            Call WriteFileLog(writeLogButton)
+            Call WriteFileLog("FirmTo5")
 
             Do While rsyncProcessing = True
                 System.Windows.Forms.Application.DoEvents()
@@ -536,9 +471,7 @@ Friend Class mainFormRemote
                 If VerifyClosed = 1 Then
                     DisplayMessage = Message5
                 End If
-                msg = DisplayMessage
-                Call AddMessage(msg)
-                DisplayMessage = msg
+                Call AddMessage(DisplayMessage)
                 Exit Sub
             End If
 
@@ -546,13 +479,10 @@ Friend Class mainFormRemote
             DisplayMessage = Message6
 
             'the upload file will not go to this, it will get replaced on TO
-            writeLogButton = "FirmTo6"
-            Call WriteFileLog(writeLogButton)
+            Call WriteFileLog("FirmTo6")
             ' If the move fails, the flags are left unchanged, so the send can be retried.
             If Not MoveFolderWithSubfolders(WorkDir, BackupDir & "\toclient\") Then
-                msg = Message12
-                Call AddMessage(msg)
-                Message12 = msg
+                Call AddMessage(Message12)
                 Exit Sub
             End If
             'this is now a safeguard to make sure the work folder is empty
@@ -572,8 +502,7 @@ Friend Class mainFormRemote
 
                         myCount += 1
                         If myCount = 10 Then
-                            msg = "ERROR: Files still exist in work folder" & Message0
-                            Call AddMessage(msg)
+                            Call AddMessage("ERROR: Files still exist in work folder" & Message0)
                             Exit Sub
                         End If
 
@@ -583,26 +512,17 @@ Friend Class mainFormRemote
                 Loop
             End If
 
-            writeLogButton = "FirmTo7"
-            Call WriteFileLog(writeLogButton)
+            Call WriteFileLog("FirmTo7")
             ' The flag swap happens only after WorkDir is confirmed clear of .qbw files.
             dbi.SetFlag("FirmTo", gUser, 1)
             dbi.SetFlag("FirmFrom", gUser, 0)
-            writeLogButton = "FirmTo8"
-            Call WriteFileLog(writeLogButton)
-            msg = Message9
-            Call AddMessage(msg)
-            Message9 = msg
+            Call WriteFileLog("FirmTo8")
+            Call AddMessage(Message9)
 
         Catch ex As Exception
-            msg = DisplayMessage
-            Call AddMessage(msg)
-            DisplayMessage = msg
-            Dim writeLogButton As String
-            writeLogButton = CStr(Err.Number)
-            Call WriteFileLog(writeLogButton)
-            writeLogButton = Err.Description
-            Call WriteFileLog(writeLogButton)
+            Call AddMessage(DisplayMessage)
+            Call WriteFileLog(CStr(Err.Number))
+            Call WriteFileLog(Err.Description)
             rsyncError = True
         End Try
 
@@ -813,21 +733,17 @@ Friend Class mainFormRemote
                 state = "Unknown state: " & e.state.ToString
         End Select
 
-        Dim msg As String
         ' SendingCopy events are left out of the log; they drive the per-file progress bar.
         If state <> "SendingCopy" Then
-            msg = DateTime.Now.ToString & " (" & state & ") " & _
+            WriteFileLog(DateTime.Now.ToString & " (" & state & ") " & _
                   "File: " & e.filename & " " & _
                   "Message: " & e.progressMessage & " " & _
-                  "Bytes: " & e.bytesTransferred.ToString
-            WriteFileLog(msg)
+                  "Bytes: " & e.bytesTransferred.ToString)
         End If
 
         If e.state = SyncClientLib.State.stateSyncComplete Then
-            msg = "--------------- END ---------------"
-            WriteFileLog(msg)
-            msg = ""
-            WriteFileLog(msg)
+            WriteFileLog("--------------- END ---------------")
+            WriteFileLog("")
         End If
 
         If e.state = SyncClientLib.State.stateGenerating Then
@@ -837,11 +753,8 @@ Friend Class mainFormRemote
                 ProgressBar1.Maximum = e.totalBytes
                 bWroteFile = False
             End If
-            Dim msg0 As Object = "Total number of files = " & CStr(e.totalBytes)
-            Call AddMessage(msg0)
-            msg0 = Message2
-            Call AddMessage(msg0)
-            Message2 = msg0
+            Call AddMessage("Total number of files = " & e.totalBytes)
+            Call AddMessage(Message2)
         ElseIf e.state = SyncClientLib.State.stateSendingCopy Then
             ' Per-file percentage: for example, 2500 of 10000 bytes gives 25. An empty file (0 bytes
             ' in all) leaves the bar as it is.
