@@ -613,23 +613,23 @@ Partial Class mainFormClient
 
         ' State 7 has no name here, so it is logged as Unknown.
         Select Case e.state
-            Case 0
+            Case SyncClientLib.State.stStart
                 stateStr = "Start"
-            Case 1
+            Case SyncClientLib.State.stGenerating
                 stateStr = "Generating"
-            Case 2
+            Case SyncClientLib.State.stSendingCopy
                 stateStr = "SendingCopy"
-            Case 3
+            Case SyncClientLib.State.stSendingUpdates
                 stateStr = "SendingUpdates"
-            Case 4
+            Case SyncClientLib.State.stUpdatesSent
                 stateStr = "UpdatesSent"
-            Case 5
+            Case SyncClientLib.State.stReceiving
                 stateStr = "Receiving"
-            Case 6
+            Case SyncClientLib.State.stWarning
                 stateStr = "Warning"
-            Case 8
+            Case SyncClientLib.State.stError
                 stateStr = "Error"
-            Case 9
+            Case SyncClientLib.State.stComplete
                 stateStr = "Complete"
             Case Else
                 stateStr = "Unknown state: " & e.state.ToString()
@@ -642,13 +642,13 @@ Partial Class mainFormClient
             WriteFileLog(DateTime.Now.ToString() & " (" & stateStr & ") File: " & e.filename & " Message: " & e.progressMessage & " Bytes: " & e.bytesTransferred.ToString())
         End If
 
-        If e.state = 9 Then
+        If e.state = SyncClientLib.State.stComplete Then
             WriteFileLog("--------------- END ---------------")
             WriteFileLog("")
         End If
 
 
-        If e.state = 1 Then
+        If e.state = SyncClientLib.State.stGenerating Then
             If e.totalBytes > 0 Then
                 ' In state 1, totalBytes is used as the file count. State 4 adds one per finished
                 ' file, so the bar fills as files complete.
@@ -659,7 +659,7 @@ Partial Class mainFormClient
 
             AddMessage(Message2)
 
-        ElseIf e.state = 2 Then
+        ElseIf e.state = SyncClientLib.State.stSendingCopy Then
             ' This gives a percentage of the current file. For example, 512 of 2048 bytes gives
             ' 25.
             If e.totalBytes > 0 Then FileProgressBar.Value = CInt(e.bytesTransferred / e.totalBytes * 100)
@@ -667,7 +667,7 @@ Partial Class mainFormClient
             If bWroteFile = False Then
                 bWroteFile = True
             End If
-        ElseIf e.state = 4 Then
+        ElseIf e.state = SyncClientLib.State.stUpdatesSent Then
             ' moved this to state = 4 fires after file sent or received, but not after
             ' directory has been updated via boWOC
             ' since code for AllDone routine also moved to this state, prob never get to 
@@ -681,12 +681,12 @@ Partial Class mainFormClient
             BadPasswordOrLogin = 0
             TransferDisconnected = 0
             VerifyClosed = 0
-        ElseIf e.state = 5 Then
+        ElseIf e.state = SyncClientLib.State.stReceiving Then
             If e.totalBytes > 0 Then FileProgressBar.Value = CInt(e.bytesTransferred / e.totalBytes * 100)
             If bWroteFile = False Then
                 bWroteFile = True
             End If
-        ElseIf e.state = 8 Then
+        ElseIf e.state = SyncClientLib.State.stError Then
             rsyncError = True
             ' A bad login is recognised only by this exact message. The other checks below look
             ' for substrings.
@@ -712,7 +712,7 @@ Partial Class mainFormClient
                 VerifyClosed = 1
             End If
 
-        ElseIf e.state = 9 Then
+        ElseIf e.state = SyncClientLib.State.stComplete Then
             TotalProgressBar.Value = 0
             FileProgressBar.Value = 0
             ' This is the only place rsyncProcessing is cleared, and it releases every waiting

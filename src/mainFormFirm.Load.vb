@@ -100,12 +100,12 @@ Partial Friend Class mainFormFirm
 
     End Sub
     Public Sub AddMessage(ByRef messageText)
-        statusBox.Text = statusBox.Text & messageText & Chr(13) & Chr(10)
+        statusBox.Text = statusBox.Text & messageText & vbCrLf
         ' Moving the caret to the end before scrolling keeps the newest line in view.
         statusBox.SelectionStart = statusBox.Text.Length
         statusBox.ScrollToCaret()
         ' Messages are mirrored here, and ClearMessageBox does not clear this copy.
-        My.Forms.ShowAllStatusBox.statusBox.AppendText(messageText & Chr(13) & Chr(10))
+        My.Forms.ShowAllStatusBox.statusBox.AppendText(messageText & vbCrLf)
     End Sub
     Public Sub ClearMessageBox()
         statusBox.Clear()

@@ -57,7 +57,7 @@ Friend Class mainFormRemote
 
     Public Sub AddMessage(ByRef messageText As Object)
         ' Refresh repaints at once, because the UI thread stays busy in the transfer waits.
-        statusBox.Text = statusBox.Text & messageText & Chr(13) & Chr(10)
+        statusBox.Text = statusBox.Text & messageText & vbCrLf
         statusBox.Refresh()
     End Sub
 
