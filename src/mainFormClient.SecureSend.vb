@@ -265,7 +265,6 @@ Partial Class mainFormClient
 		Dim strFile As StreamWriter
 		Dim SSfile As StreamWriter
 
-        Dim strMsg As String = ""
         Dim intFileCount As Integer = 0
 
         'strFile The file we send to the server that contains the details of the files we are sending
@@ -312,7 +311,6 @@ Partial Class mainFormClient
 			AddMessage(Message2)
 			SSProgressBar.Visible = True
 			
-			dim strFolderName As string = "Secure Send " & Date.Now.ToString("yyyy-MM-dd hh-mm tt") & "/"
 			Dim arrayFileName As New List(Of String)
             Dim arrayUpload As List(Of uploadFilesData)
 	
@@ -342,7 +340,7 @@ Partial Class mainFormClient
                 Dim itm As ListViewItem = lvSecureSend.FindItemWithText(uploadRecord.s3path.Replace("/", "\"), True, 0, False)
                 Try
                     strFile.WriteLine ("Calling objDocuments.upload() for file: " & itm.Tag.ToString)
-                    strMsg = objDocuments.upload(uploadRecord.s3url, itm.Tag.ToString)
+                    objDocuments.upload(uploadRecord.s3url, itm.Tag.ToString)
                     AddMessage("Uploaded: " & itm.Tag.ToString)
                     strFile.WriteLine(" Upload() Response: " & itm.Tag.ToString)
                     SSFile.WriteLine(itm.Tag.ToString)
@@ -402,7 +400,6 @@ Partial Class mainFormClient
 
         Dim strFile As StreamWriter = File.AppendText(My.Application.Info.DirectoryPath & "\receiver.SR.log")
         Dim SSfile As StreamWriter = File.CreateText(My.Application.Info.DirectoryPath & "\receiver.SR.last.log")
-        Dim strMsg As String = ""
         Dim strUsername As String = gUser
         MakeDiagsHeader()
 		For Each thing as String In DiagsHeader
@@ -614,8 +611,7 @@ Partial Class mainFormClient
 					System.Windows.Forms.Application.DoEvents()
 				Loop
 			End If
-            Dim file1 As String = "senddiags.txt"
-            PutInfoTxt(file1)
+            PutInfoTxt("senddiags.txt")
 
             MyMessageBox.ShowBox("Diags and logs have been sent")
         Catch ex As Exception

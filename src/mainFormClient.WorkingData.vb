@@ -371,7 +371,6 @@ Partial Class mainFormClient
     ''' </summary>
     Private Sub PutFolderInfo(ByVal TheFolder As String, ByVal TheFolderName As String, ByRef StreamRef As System.IO.StreamWriter)
         Dim FileInfo As FileInfo
-        Dim LocalFile As String
         Try
             If System.IO.Directory.Exists(TheFolder) Then
                 StreamRef.WriteLine("Files in " & TheFolderName & ": ")
@@ -400,8 +399,6 @@ Partial Class mainFormClient
                     ' Any exception ends the listing for this folder only. The rest of the report
                     ' is still written.
                     For Each strFilePath As String In qbwFilePaths
-                        LocalFile = strFilePath.Substring(TheFolder.Length + 1)
-
                         FileInfo = New FileInfo(strFilePath)
 
                         StreamRef.WriteLine(FileInfo.Name & " " & FileInfo.Length & " " & FileInfo.LastWriteTime)

@@ -424,7 +424,6 @@ Partial Class mainFormFirm
     ''' </summary>
     Private Sub SendFiles()
 
-        Dim Response As String = ""
         Dim NumFilesUploaded As Integer = 0
 
         If lvSecureSend.Items.Count > 0 Then
@@ -460,7 +459,6 @@ Partial Class mainFormFirm
 
                 AddMessage(Message2)
 
-                Dim FolderName As String = "Secure Send " + DateTime.Now.ToString("yyyy-MM-dd hh-mm tt") + "/"
                 Dim listOfFiles As New List(Of String)
 
                 For Each item As ListViewItem In lvSecureSend.Items
@@ -485,7 +483,7 @@ Partial Class mainFormFirm
 
                     Try
                         downloadmessage.WriteLine("Calling objDocuments.upload() for file: " + LvItm.Tag.ToString)
-                        Response = objDocuments.upload(s3file.s3url, LvItm.Tag.ToString)
+                        objDocuments.upload(s3file.s3url, LvItm.Tag.ToString)
                         AddMessage("Uploaded: " + LvItm.Tag.ToString)
                         downloadmessage.WriteLine(" Upload() Response: " + LvItm.Tag.ToString)
                         downloadlastmessage.WriteLine(LvItm.Tag.ToString)
@@ -607,7 +605,7 @@ Partial Class mainFormFirm
         Dim r As New RASAPIInteract
 
         Try
-            Dim targetDrawerToUpload As String
+            Dim timestampFolder As String
             Dim LastSync As Date
             Dim fileName As String
             Dim LastTimeClosed As Date
@@ -616,7 +614,7 @@ Partial Class mainFormFirm
 
             LastSync = r.LastDateTimeofDirection(FlagName, gUser)
             timestamp = Date.Now.ToString("yyyy_MM_dd_HHmm")
-            targetDrawerToUpload = Path.Combine(TheFolder, timestamp)
+            timestampFolder = Path.Combine(TheFolder, timestamp)
 
             ' Only files directly in TheFolder are scanned, not subfolders. A three-letter
             ' extension pattern also returns names whose extension merely begins with qbw.
@@ -632,10 +630,10 @@ Partial Class mainFormFirm
 
                 If TimeSinceLastSync > 0 Then
                     'Create folder for backup if not exists
-                    If Not Directory.Exists(targetDrawerToUpload) Then
-                        MakeFolder(targetDrawerToUpload)
+                    If Not Directory.Exists(timestampFolder) Then
+                        MakeFolder(timestampFolder)
                     End If
-                    CopyFileIfNotExists(fileFullPath, Path.Combine(targetDrawerToUpload, fileName))
+                    CopyFileIfNotExists(fileFullPath, Path.Combine(timestampFolder, fileName))
                 End If
             Next
 

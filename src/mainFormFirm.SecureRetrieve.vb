@@ -207,7 +207,6 @@ Partial Friend Class mainFormFirm
         'create log file
         Dim log As StreamWriter = File.AppendText(My.Application.Info.DirectoryPath + "\" + "receiver.log")
         Dim llog As StreamWriter = File.CreateText(My.Application.Info.DirectoryPath + "\" + "receiver.last.log")
-        Dim errorValue As String = ""
 
         'parse clients name
         Dim clientName As String = Regex.Split(cboClients.SelectedItem.ToString, " - ").First

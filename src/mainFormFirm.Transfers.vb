@@ -635,8 +635,6 @@ Partial Friend Class mainFormFirm
                         filePaths = Directory.GetFiles(TheFolder)
                     End If
                     For Each filePath As String In filePaths
-                        Dim fileName As String
-                        fileName = filePath.Substring(TheFolder.Length + 1)
                         f = New System.IO.FileInfo(filePath)
                         StreamRef.WriteLine(f.Name & " " & f.Length & " " & f.LastWriteTime)
                     Next

@@ -621,7 +621,7 @@ Friend Class mainFormRemote
                 StreamRef.WriteLine("Files in " & TheFolderName & ": ")
                 If File.Exists(TheFolder & "\" & "jrnlrow.dat") Then
                     Dim oFileInfo = New FileInfo(TheFolder & "\" & "jrnlrow.dat")
-                    StreamRef.WriteLine(oFileInfo.Name & " " & CStr(oFileInfo.Length) & " " & CStr(oFileInfo.LastWriteTime))
+                    StreamRef.WriteLine(oFileInfo.Name & " " & oFileInfo.Length & " " & oFileInfo.LastWriteTime)
                 Else
                     Dim arrFiles() As String
                     If gFilesToSend = "QBWs only" Then
@@ -631,11 +631,9 @@ Friend Class mainFormRemote
                     End If
 
                     Dim strFilePath As String
-                    Dim strFileName As String
                     For Each strFilePath In arrFiles
-                        strFileName = strFilePath.Substring(TheFolder.Length + 1)
                         Dim oFileInfo2 = New FileInfo(strFilePath)
-                        StreamRef.WriteLine(oFileInfo2.Name & " " & CStr(oFileInfo2.Length) & " " & CStr(oFileInfo2.LastWriteTime))
+                        StreamRef.WriteLine(oFileInfo2.Name & " " & oFileInfo2.Length & " " & oFileInfo2.LastWriteTime)
                     Next strFilePath
                 End If
                 StreamRef.WriteLine()
