@@ -25,8 +25,8 @@ Partial Class mainFormClient
 			
 			NeedsCopyToBackupFolder = False
 			
-			dim sLongDate As Date
-			dim sShortDate As Date
+			dim transferFileDate As Date
+			dim backupFileDate As Date
 			Dim sMatchingFilenamesArray() As String = IO.Directory.GetFiles(gDirectory,TheWildCard)
 			dim sShortFilename As String
 
@@ -39,12 +39,12 @@ Partial Class mainFormClient
 
 					'get the date, hour, minutes and seconds of when the transfer file was last written to.
 					'We will compare this date with what is in the backup folder
-					sLongDate = System.IO.File.GetLastWriteTime(strLongFullFileName)
-					sShortDate = System.IO.File.GetLastWriteTime(gDirectory + "\backup\" + sShortFilename)
+					transferFileDate = System.IO.File.GetLastWriteTime(strLongFullFileName)
+					backupFileDate = System.IO.File.GetLastWriteTime(gDirectory + "\backup\" + sShortFilename)
 
 					'If the file in the transfer folder is newer than that in the backup folder
 					'then return TRUE that we should copy the file
-					If DateDiff(DateInterval.Second,sShortDate, sLongDate) > 0 Then
+					If DateDiff(DateInterval.Second,backupFileDate, transferFileDate) > 0 Then
 						NeedsCopyToBackupFolder = True
 					End If
 				Else

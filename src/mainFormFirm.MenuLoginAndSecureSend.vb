@@ -428,34 +428,34 @@ Partial Class mainFormFirm
 
         If lvSecureSend.Items.Count > 0 Then
 
-            Dim downloadmessage As StreamWriter = Nothing
-            Dim downloadlastmessage As StreamWriter = Nothing
+            Dim senderLog As StreamWriter = Nothing
+            Dim senderLastLog As StreamWriter = Nothing
 
             Try
-                downloadmessage = File.AppendText(My.Application.Info.DirectoryPath + "\sender.SR.log")
-                downloadlastmessage = File.AppendText(My.Application.Info.DirectoryPath + "\sender.SR.last.log")
+                senderLog = File.AppendText(My.Application.Info.DirectoryPath + "\sender.SR.log")
+                senderLastLog = File.AppendText(My.Application.Info.DirectoryPath + "\sender.SR.last.log")
 
                 MakeDiagsHeader()
 
                 For Each s As String In DiagsHeader
-                    downloadmessage.WriteLine(s)
+                    senderLog.WriteLine(s)
                 Next
 
-                downloadmessage.WriteLine("")
-                downloadmessage.WriteLine("ID: " + SRusername)
-                downloadmessage.WriteLine("")
+                senderLog.WriteLine("")
+                senderLog.WriteLine("ID: " + SRusername)
+                senderLog.WriteLine("")
 
                 For Each s As String In DiagsHeader
-                    downloadlastmessage.WriteLine(s)
+                    senderLastLog.WriteLine(s)
                 Next
 
-                downloadlastmessage.WriteLine("")
-                downloadlastmessage.WriteLine("ID: " + SRusername)
-                downloadlastmessage.WriteLine("")
+                senderLastLog.WriteLine("")
+                senderLastLog.WriteLine("ID: " + SRusername)
+                senderLastLog.WriteLine("")
 
                 Cursor = Cursors.WaitCursor
 
-                downloadmessage.WriteLine(DateTime.Now.ToString("MM/dd/yyyy  HH:mm:ss") + " SendLogin()")
+                senderLog.WriteLine(DateTime.Now.ToString("MM/dd/yyyy  HH:mm:ss") + " SendLogin()")
 
                 AddMessage(Message2)
 
@@ -465,9 +465,9 @@ Partial Class mainFormFirm
                     listOfFiles.Add(item.Text.Replace("\", "/"))
                 Next
 
-                downloadmessage.WriteLine(DateTime.Now.ToString("MM/dd/yyyy  HH:mm:ss") + " objDocuments.secureUploadUrlsSR()")
-                downloadmessage.WriteLine("")
-                downloadlastmessage.WriteLine("Files sent:")
+                senderLog.WriteLine(DateTime.Now.ToString("MM/dd/yyyy  HH:mm:ss") + " objDocuments.secureUploadUrlsSR()")
+                senderLog.WriteLine("")
+                senderLastLog.WriteLine("Files sent:")
 
                 Dim objDocuments As New Documents()
 
@@ -482,18 +482,18 @@ Partial Class mainFormFirm
                     Dim LvItm As ListViewItem = lvSecureSend.FindItemWithText(s3file.s3path.Replace("/", "\"), True, 0, False)
 
                     Try
-                        downloadmessage.WriteLine("Calling objDocuments.upload() for file: " + LvItm.Tag.ToString)
+                        senderLog.WriteLine("Calling objDocuments.upload() for file: " + LvItm.Tag.ToString)
                         objDocuments.upload(s3file.s3url, LvItm.Tag.ToString)
                         AddMessage("Uploaded: " + LvItm.Tag.ToString)
-                        downloadmessage.WriteLine(" Upload() Response: " + LvItm.Tag.ToString)
-                        downloadlastmessage.WriteLine(LvItm.Tag.ToString)
+                        senderLog.WriteLine(" Upload() Response: " + LvItm.Tag.ToString)
+                        senderLastLog.WriteLine(LvItm.Tag.ToString)
 
                         NumFilesUploaded = NumFilesUploaded + 1
                     Catch ex As Exception
                         ' A failure on one file is logged to both logs and the loop goes on with
                         ' the next file.
-                        downloadmessage.WriteLine(ex)
-                        downloadlastmessage.WriteLine(ex)
+                        senderLog.WriteLine(ex)
+                        senderLastLog.WriteLine(ex)
                     End Try
                     ' Every returned file leaves the list after its attempt, whether or not the
                     ' upload succeeded. Only the log files record which ones failed.
@@ -502,15 +502,15 @@ Partial Class mainFormFirm
                 Next
 
             Catch ex As Exception
-                downloadmessage.WriteLine(ex)
+                senderLog.WriteLine(ex)
             Finally
                 Cursor = Cursors.Default
-                downloadmessage.WriteLine("Number of Files=" & NumFilesUploaded)
-                downloadmessage.WriteLine("")
-                downloadmessage.Close()
-                downloadlastmessage.WriteLine("Number of Files=" & NumFilesUploaded)
-                downloadlastmessage.WriteLine("")
-                downloadlastmessage.Close()
+                senderLog.WriteLine("Number of Files=" & NumFilesUploaded)
+                senderLog.WriteLine("")
+                senderLog.Close()
+                senderLastLog.WriteLine("Number of Files=" & NumFilesUploaded)
+                senderLastLog.WriteLine("")
+                senderLastLog.Close()
 
                 ' The notification and the log sends happen only when at least one file was
                 ' uploaded.

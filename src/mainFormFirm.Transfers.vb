@@ -11,8 +11,8 @@ Partial Friend Class mainFormFirm
         Try
             Dim SyncSource As String
 
-            Dim gReview As Integer
-            Dim gVerify As Integer
+            Dim reviewData As Integer
+            Dim fromOffice As Integer
 
             Dim aAPI As New RASAPIInteract
 
@@ -46,14 +46,14 @@ Partial Friend Class mainFormFirm
                 End If
             End If
 
-            gReview = 0
-            gVerify = 0
+            reviewData = 0
+            fromOffice = 0
 
             ' SendOnly takes precedence over ClientTo and FirmToOffice. When it is set, only
             ' review data is pulled and the working-data flags are left for a later retrieve.
             If aAPI.GetFlag("SendOnly", gUser) = 1 Then
                 WriteFileLog("FirmFROM 2")
-                gReview = 1
+                reviewData = 1
             Else
                 Dim errorInFROM As Integer
                 errorInFROM = 1
@@ -64,7 +64,7 @@ Partial Friend Class mainFormFirm
                 ElseIf aAPI.GetFlag("FirmToOffice", gUser) = 1 Then
                     WriteFileLog("FirmFROM 4")
                     errorInFROM = 0
-                    gVerify = 1
+                    fromOffice = 1
                 End If
 
                 WriteFileLog("FirmFROM 5")
@@ -89,7 +89,7 @@ Partial Friend Class mainFormFirm
 
             ' Review data is pulled into the review directory and working data into the work
             ' directory. The two paths use different sync sources.
-            If gReview = 1 Then
+            If reviewData = 1 Then
                 AddMessage("Receiving Review Data")
 
                 'Create and clear the review folder
@@ -204,7 +204,7 @@ Partial Friend Class mainFormFirm
                 UnMarkReadOnly(gDirectory & "\" & gUser)
             End If
 
-            If gReview = 1 Then
+            If reviewData = 1 Then
                 WriteFileLog("FirmFROM 11")
 
                 ' SendOnly is cleared only after a successful pull. A failed pull leaves it set,
@@ -232,9 +232,9 @@ Partial Friend Class mainFormFirm
 
                 WriteFileLog("FirmFROM 14")
 
-                ' gVerify is 1 only when FirmToOffice was set. That data goes to the fromoffice
+                ' fromOffice is 1 only when FirmToOffice was set. That data goes to the fromoffice
                 ' backup; client data goes to fromclient.
-                If gVerify = 0 Then
+                If fromOffice = 0 Then
                     CopyFilesWithWildCard(gDirectory & "\" & gUser, gBackupDirectory & "\" & gUser & "\fromclient\", "*.*")
                 Else
                     CopyFilesWithWildCard(gDirectory & "\" & gUser, gBackupDirectory & "\" & gUser & "\fromoffice\", "*.*")
@@ -565,7 +565,7 @@ Partial Friend Class mainFormFirm
             ' The push succeeded. Later exceptions report Message6.
             DisplayMessage = Message6
 
-            ' FirmFROM reads FirmToOffice on the next retrieve. It then sets gVerify and backs the
+            ' FirmFROM reads FirmToOffice on the next retrieve. It then sets fromOffice and backs the
             ' data up to fromoffice.
             aAPI.SetFlag("FirmToOffice", gUser, 1)
             aAPI.SetFlag("FirmFrom", gUser, 0)

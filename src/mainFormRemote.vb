@@ -148,28 +148,28 @@ Friend Class mainFormRemote
     Private Function ChooseSyncFolder()
 
         ' Starting age in days, so any file younger than 1000 days can win.
-        Dim minDate As Object = 1000
+        Dim minDays As Object = 1000
         Dim minFolder As Object = ReviewDir
 
         Try
 
-            Dim d1 As Date
-            Dim d2 As Date
-            Dim tdate As Object
+            Dim fileDate As Date
+            Dim today As Date
+            Dim days As Object
             ' Today's date with the time of day dropped, so ages count calendar days.
-            d2 = Date.Today
+            today = Date.Today
             minFolder = gReviewDirectory & "\" & gUser
 
-            ' The review scan only lowers minDate and never sets minFolder, so it acts as the bar
+            ' The review scan only lowers minDays and never sets minFolder, so it acts as the bar
             ' the fromclient files must beat.
             If Directory.Exists(ReviewDir) Then
 
                 Dim arrfiles() As String = GetFilesMultipleExt(ReviewDir, "*.qbw|*.dat")
                 For Each oneFile As String In arrfiles
-                    d1 = File.GetLastWriteTime(oneFile)
-                    tdate = DateDiff(DateInterval.Day, d1, d2)
-                    If tdate < minDate Then
-                        minDate = tdate
+                    fileDate = File.GetLastWriteTime(oneFile)
+                    days = DateDiff(DateInterval.Day, fileDate, today)
+                    If days < minDays Then
+                        minDays = days
                     End If
                 Next
 
@@ -179,10 +179,10 @@ Friend Class mainFormRemote
 
                 Dim arrfiles() As String = GetFilesMultipleExt(BackupDir & "\fromclient\", "*.qbw|*.dat")
                 For Each oneFile As String In arrfiles
-                    d1 = File.GetLastWriteTime(oneFile)
-                    tdate = DateDiff(DateInterval.Day, d1, d2)
-                    If tdate < minDate Then
-                        minDate = tdate
+                    fileDate = File.GetLastWriteTime(oneFile)
+                    days = DateDiff(DateInterval.Day, fileDate, today)
+                    If days < minDays Then
+                        minDays = days
                         minFolder = BackupDir & "\fromclient\"
                     End If
                 Next
@@ -215,22 +215,22 @@ Friend Class mainFormRemote
             Call WriteFileLog("FirmFROM 2")
             'check for review flag
             Dim reviewFlag As Object = 0
-            Dim ClientToFlag As Object = 0
+            Dim noWorkingData As Object = 0
             Call WriteFileLog("FirmFROM 3")
             If dbi.GetFlag("SendOnly", gUser) = 1 Then
                 Call WriteFileLog("FirmFROM 4")
                 reviewFlag = 1
             Else
                 'check to see if  ClientTo is 1
-                ClientToFlag = 1
-                ' ClientTo=1 means working data is waiting. ClientToFlag stays 1 and stops the
+                noWorkingData = 1
+                ' ClientTo=1 means working data is waiting. noWorkingData stays 1 and stops the
                 ' retrieve when it is not.
                 If dbi.GetFlag("ClientTo", gUser) = 1 Then
                     Call WriteFileLog("FirmFROM 5")
-                    ClientToFlag = 0
+                    noWorkingData = 0
                 End If
 
-                If ClientToFlag Then
+                If noWorkingData Then
                     'Quick get fired from them
                     Call AddMessage(Message7)
                     Exit Sub
