@@ -11,7 +11,7 @@ Public Class ClientToolTests
         list.SetSelected(list.Items.IndexOf(name), True)
     End Sub
 
-    ' C9: Send Diagnostics stores ClientTool.log, sender.log and senddiags.txt for the support team.
+    ' Send Diagnostics stores ClientTool.log, sender.log and senddiags.txt for the support team.
     <Fact>
     Public Sub SendDiagnosticsStoresTheLogsAndTheReport()
         Ui.Run(Sub()
@@ -28,7 +28,7 @@ Public Class ClientToolTests
                End Sub)
     End Sub
 
-    ' C10: each port test reports FAILED when its host cannot be reached.
+    ' Each port test reports FAILED when its host cannot be reached.
     <Fact>
     Public Sub PortTestsReportFailedWithoutNetwork()
         Ui.Run(Sub()
@@ -42,7 +42,7 @@ Public Class ClientToolTests
                End Sub)
     End Sub
 
-    ' C12, C11: desktop sharing starts its programs with the Client ID; the web pages go to their addresses (as far as mono shows).
+    ' Desktop sharing starts its programs with the Client ID; the web pages go to their addresses (as far as mono shows).
     <Fact>
     Public Sub DesktopSharingStartsItsProgramsAndWebPagesTheirAddresses()
         Ui.Run(Sub()
@@ -63,7 +63,7 @@ Public Class ClientToolTests
                End Sub)
     End Sub
 
-    ' C13, C14: Reconfigure and the Files menu are refused while a transfer runs.
+    ' Reconfigure and the Files menu are refused while a transfer runs.
     <Fact>
     Public Sub UtilitiesAreRefusedWhileATransferRuns()
         Ui.Run(Sub()
@@ -79,7 +79,7 @@ Public Class ClientToolTests
                End Sub)
     End Sub
 
-    ' C13: Reconfigure (button and menu) opens the client setup filled from the config file.
+    ' Reconfigure (button and menu) opens the client setup filled from the config file.
     <Fact>
     Public Sub ReconfigureOpensTheSetupFilledFromTheConfig()
         Ui.Run(Sub()
@@ -96,7 +96,7 @@ Public Class ClientToolTests
                End Sub)
     End Sub
 
-    ' C14: Select copies the listed files into the transfer folder; Search finds a file in a subfolder.
+    ' Select copies the listed files into the transfer folder; Search finds a file in a subfolder.
     <Fact>
     Public Sub SelectCopiesFilesInAndSearchFindsThemInSubfolders()
         Ui.Run(Sub()
@@ -116,7 +116,7 @@ Public Class ClientToolTests
                End Sub)
     End Sub
 
-    ' C14: Archive and Storage to Archive move the chosen files; Backup restores a copy and Archive All empties the backup.
+    ' Archive and Storage to Archive move the chosen files; Backup restores a copy and Archive All empties the backup.
     <Fact>
     Public Sub ArchiveStorageAndBackupMoveTheChosenFiles()
         Ui.Run(Sub()
@@ -147,7 +147,7 @@ Public Class ClientToolTests
                End Sub)
     End Sub
 
-    ' C15: Task Manager and Fix File Permissions start their programs, Delete TLGs removes *.tlg, Tool Version shows the build.
+    ' Task Manager and Fix File Permissions start their programs, Delete TLGs removes *.tlg, Tool Version shows the build.
     <Fact>
     Public Sub UtilitiesMenuRunsItsTools()
         Ui.Run(Sub()
@@ -165,7 +165,7 @@ Public Class ClientToolTests
                End Sub)
     End Sub
 
-    ' C16: a double-click on the status box shows every message, also those cleared from the box.
+    ' A double-click on the status box shows every message, also those cleared from the box.
     <Fact>
     Public Sub StatusBoxDoubleClickShowsEveryMessage()
         Ui.Run(Sub()
@@ -180,7 +180,7 @@ Public Class ClientToolTests
                End Sub)
     End Sub
 
-    ' C17: closing during a transfer asks with ExitContinue; Continue keeps the tool open.
+    ' Closing during a transfer asks with ExitContinue; Continue keeps the tool open.
     <Fact>
     Public Sub ClosingDuringATransferAsksAndContinueKeepsTheWindow()
         Ui.Run(Sub()

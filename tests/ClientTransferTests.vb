@@ -3,7 +3,7 @@ Imports System.Reflection
 Public Class ClientTransferTests
     Inherits ToolTest
 
-    ' C1: Load shows the Client ID; a missing transfer folder is reported; UpdateFlag=1 opens the update page.
+    ' Load shows the Client ID; a missing transfer folder is reported; UpdateFlag=1 opens the update page.
     <Fact>
     Public Sub LoadShowsTheClientIdAndReportsAMissingFolder()
         Ui.Run(Sub()
@@ -16,7 +16,7 @@ Public Class ClientTransferTests
                End Sub)
     End Sub
 
-    ' C2: Send Review Data copies the data to backup, pushes it and flags SendOnly; an empty file's progress (0 of 0
+    ' Send Review Data copies the data to backup, pushes it and flags SendOnly; an empty file's progress (0 of 0
     ' bytes) leaves the bar as it is.
     <Fact>
     Public Sub SendReviewDataBacksUpPushesAndFlagsSendOnly()
@@ -34,7 +34,7 @@ Public Class ClientTransferTests
                End Sub)
     End Sub
 
-    ' C2: with SendFromBackup=1 the old backup is archived, the backup refreshed and pushed from, the flag cleared.
+    ' With SendFromBackup=1 the old backup is archived, the backup refreshed and pushed from, the flag cleared.
     <Fact>
     Public Sub SendFromBackupArchivesTheBackupAndPushesFromIt()
         Ui.Run(Sub()
@@ -52,7 +52,7 @@ Public Class ClientTransferTests
                End Sub)
     End Sub
 
-    ' C3: Send Working Data through SWDContinue pushes "SWD", moves the files to backup and flips the flags.
+    ' Send Working Data through SWDContinue pushes "SWD", moves the files to backup and flips the flags.
     <Fact>
     Public Sub SendWorkingDataPushesMovesToBackupAndFlagsClientTo()
         Ui.Run(Sub()
@@ -70,7 +70,7 @@ Public Class ClientTransferTests
                End Sub)
     End Sub
 
-    ' C4: Retrieve Data pulls what the firm pushed ("FSTC") into the transfer folder and flips the flags.
+    ' Retrieve Data pulls what the firm pushed ("FSTC") into the transfer folder and flips the flags.
     <Fact>
     Public Sub RetrieveDataPullsWhatTheFirmSentAndFlagsClientFrom()
         Ui.Run(Sub()
@@ -86,7 +86,7 @@ Public Class ClientTransferTests
                End Sub)
     End Sub
 
-    ' C5: My Data lists the data that will be sent and stores files aside.
+    ' My Data lists the data that will be sent and stores files aside.
     <Fact>
     Public Sub MyDataListsTheDataToSendAndStoresFilesAside()
         Ui.Run(Sub()
@@ -106,7 +106,7 @@ Public Class ClientTransferTests
                End Sub)
     End Sub
 
-    ' C6: Secure Send adds files from both trees, clears, and uploads the list to the stand-in storage;
+    ' Secure Send adds files from both trees, clears, and uploads the list to the stand-in storage;
     ' an open file is caught though another name begins with its own; a locked sender.log is an upload issue.
     <Fact>
     Public Sub SecureSendAddsFromTheTreesAndUploadsTheList()
@@ -156,7 +156,7 @@ Public Class ClientTransferTests
                End Sub)
     End Sub
 
-    ' C7: favourite folders saved by SSFavFolders go to folders.txt and into the favourites tree.
+    ' Favourite folders saved by SSFavFolders go to folders.txt and into the favourites tree.
     <Fact>
     Public Sub FavoriteFoldersAreSavedAndShownInTheFavoritesTree()
         Ui.Run(Sub()
@@ -172,7 +172,7 @@ Public Class ClientTransferTests
                End Sub)
     End Sub
 
-    ' C8: Secure Retrieve downloads what the firm uploaded into LORVIRO Secure Documents and the tree shows it.
+    ' Secure Retrieve downloads what the firm uploaded into LORVIRO Secure Documents and the tree shows it.
     <Fact>
     Public Sub SecureRetrieveDownloadsTheFirmsDocuments()
         Ui.Run(Sub()
@@ -212,7 +212,7 @@ Public Class ClientTransferTests
                End Sub)
     End Sub
 
-    ' C4 rule: a retrieve of the firm's send-only batch sets FirmFrom instead of ClientFrom.
+    ' A retrieve of the firm's send-only batch sets FirmFrom instead of ClientFrom.
     <Fact>
     Public Sub RetrieveOfASendOnlyBatchFlagsFirmFrom()
         Ui.Run(Sub()

@@ -40,7 +40,7 @@ Public Class FirmTests
         Return Application.OpenForms.OfType(Of FirmLogin).Any(Function(f) f.Visible)
     End Function
 
-    ' F1: Load shows the placeholders, the RAS folder and FirmLogin; a saved login logs in without asking.
+    ' Load shows the placeholders, the RAS folder and FirmLogin; a saved login logs in without asking.
     <Fact>
     Public Sub LoadShowsPlaceholdersAndAsksLoginUnlessSaved()
         Ui.Run(Sub()
@@ -61,7 +61,7 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F2: FirmLogin logs in and saves up.txt encrypted; a bad login is refused; Remove Encrypted Passwords asks again.
+    ' FirmLogin logs in and saves up.txt encrypted; a bad login is refused; Remove Encrypted Passwords asks again.
     <Fact>
     Public Sub FirmLoginSavesEncryptedLoginAndRefusesABadOne()
         Ui.Run(Sub()
@@ -85,7 +85,7 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F3: Retrieve Data for a client chosen in cbRetrieves pulls the review data first, then the working data,
+    ' Retrieve Data for a client chosen in cbRetrieves pulls the review data first, then the working data,
     ' keeping aside a backup file changed since the last send to the client.
     <Fact>
     Public Sub RetrieveDataPullsReviewThenWorkingDataOfTheChosenClient()
@@ -117,7 +117,7 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F4: Send to Client pushes the work folder, moves it to backup\ID\toclient and flags FirmTo.
+    ' Send to Client pushes the work folder, moves it to backup\ID\toclient and flags FirmTo.
     <Fact>
     Public Sub SendToClientPushesAndMovesTheWorkFolderToBackup()
         Ui.Run(Sub()
@@ -134,7 +134,7 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F5: Send to Office asks STOContinue, then pushes FSTO, moves the work folder to tooffice and flags FirmToOffice.
+    ' Send to Office asks STOContinue, then pushes FSTO, moves the work folder to tooffice and flags FirmToOffice.
     <Fact>
     Public Sub SendToOfficeContinuesIntoFirmTO2()
         Ui.Run(Sub()
@@ -150,7 +150,7 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F6: the refresh buttons list the flagged clients; choosing one fills ID and password; empty ones are refused.
+    ' The refresh buttons list the flagged clients; choosing one fills ID and password; empty ones are refused.
     <Fact>
     Public Sub RefreshListsFillIdAndPasswordAndEmptyOnesAreRefused()
         Ui.Run(Sub()
@@ -170,7 +170,7 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F8: a client's secure upload is listed after Refresh and Download Documents brings it under documents\<client>.
+    ' A client's secure upload is listed after Refresh and Download Documents brings it under documents\<client>.
     <Fact>
     Public Sub SecureRetrieveDownloadsAClientsUpload()
         Ui.Run(Sub()
@@ -189,7 +189,7 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F9: Secure Send puts the selected file in the chosen client's documents from the firm.
+    ' Secure Send puts the selected file in the chosen client's documents from the firm.
     <Fact>
     Public Sub SecureSendUploadsTheSelectedFileForTheChosenClient()
         Ui.Run(Sub()
@@ -207,7 +207,7 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F10: Send Diagnostics needs an ID, port tests fail here, ticket and management need login, the ID entry can be shown.
+    ' Send Diagnostics needs an ID, port tests fail here, ticket and management need login, the ID entry can be shown.
     <Fact>
     Public Sub SupportButtons()
         Ui.Run(Sub()
@@ -233,7 +233,7 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F11: the desktop sharing buttons start Splashtop, SplashtopSOS, Netviewer and nvClient.
+    ' The desktop sharing buttons start Splashtop, SplashtopSOS, Netviewer and nvClient.
     <Fact>
     Public Sub DesktopSharingStartsItsPrograms()
         Ui.Run(Sub()
@@ -249,7 +249,7 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F12: Reconfigure opens the setup form and Cancel keeps the folders; Task Manager starts; Tool Version shows the build.
+    ' Reconfigure opens the setup form and Cancel keeps the folders; Task Manager starts; Tool Version shows the build.
     <Fact>
     Public Sub MenuReconfigureTaskManagerAndToolVersion()
         Ui.Run(Sub()
@@ -268,7 +268,7 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F13: a double-click on the status box opens ShowAllStatusBox with the messages so far.
+    ' A double-click on the status box opens ShowAllStatusBox with the messages so far.
     <Fact>
     Public Sub StatusDoubleClickShowsAllMessages()
         Ui.Run(Sub()
@@ -281,7 +281,7 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F3/F4 rules: nothing flagged, a work folder in the way (kept by a review retrieve), an empty work folder, a wrong
+    ' Refused: nothing flagged, a work folder in the way (kept by a review retrieve), an empty work folder, a wrong
     ' password, a transfer running.
     <Fact>
     Public Sub TransfersRefuseWhatTheRulesForbid()
@@ -317,7 +317,7 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F3 rule: ChooseSyncFolder takes the folder holding the most recently saved data file, review on ties, whatever
+    ' ChooseSyncFolder takes the folder holding the most recently saved data file, review on ties, whatever
     ' the machine's date format.
     <Fact>
     Public Sub ChooseSyncFolderTakesTheNewestDataFolder()
@@ -347,7 +347,7 @@ Public Class FirmTests
                End Sub)
     End Sub
 
-    ' F8 rule: a secure download whose path climbs out of the client folder is not written.
+    ' A secure download whose path climbs out of the client folder is not written.
     <Fact>
     Public Sub SecureDownloadOutsideTheClientFolderIsNotWritten()
         Ui.Run(Sub()

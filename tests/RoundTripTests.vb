@@ -1,7 +1,7 @@
 Public Class RoundTripTests
     Inherits ToolTest
 
-    ' C3, F2, F3, F6, F4, C4: working data goes from the client to the firm and back, with the files and flags at each step.
+    ' Working data goes from the client to the firm and back, with the files and flags at each step.
     <Fact>
     Public Sub WorkingDataGoesFromTheClientToTheFirmAndBack()
         Ui.Run(Sub()

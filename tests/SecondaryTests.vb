@@ -10,7 +10,7 @@ Public Class SecondaryTests
         Return main
     End Function
 
-    ' R1: a missing RAS folder is reported; the sync control gets the ID and the QBWs-only filter.
+    ' A missing RAS folder is reported; the sync control gets the ID and the QBWs-only filter.
     <Fact>
     Public Sub LoadReportsAMissingFolderAndSetsUpTheSyncControl()
         Ui.Run(Sub()
@@ -24,7 +24,7 @@ Public Class SecondaryTests
                End Sub)
     End Sub
 
-    ' R2: Retrieve takes the review data first (SendOnly), then the working data (ClientTo), then finds nothing.
+    ' Retrieve takes the review data first (SendOnly), then the working data (ClientTo), then finds nothing.
     <Fact>
     Public Sub RetrieveTakesReviewDataThenWorkingDataThenNothing()
         Ui.Run(Sub()
@@ -50,7 +50,7 @@ Public Class SecondaryTests
                End Sub)
     End Sub
 
-    ' R3: Send needs FirmFrom=1, pushes FSTC, moves the work folder to backup\toclient and swaps the flags; then nothing is left.
+    ' Send needs FirmFrom=1, pushes FSTC, moves the work folder to backup\toclient and swaps the flags; then nothing is left.
     ' An empty file's progress (0 of 0 bytes) leaves the bar as it is.
     <Fact>
     Public Sub SendPushesTheWorkFolderAndMovesItToTheBackup()
@@ -75,7 +75,7 @@ Public Class SecondaryTests
                End Sub)
     End Sub
 
-    ' R4: Open Data warns, then lists the working or the review folder's files.
+    ' Open Data warns, then lists the working or the review folder's files.
     <Fact>
     Public Sub OpenDataListsTheWorkingAndReviewFiles()
         Ui.Run(Sub()
@@ -96,7 +96,7 @@ Public Class SecondaryTests
         Return Field(Of ListBox)(opener, "lstFiles").Items.Cast(Of String)().ToArray()
     End Function
 
-    ' R5: Utilities launch Task Manager, NV and Splashtop clients, send the log, show the version and reconfigure.
+    ' Utilities launch Task Manager, NV and Splashtop clients, send the log, show the version and reconfigure.
     <Fact>
     Public Sub UtilitiesLaunchProgramsSendTheLogShowTheVersionAndReconfigure()
         Ui.Run(Sub()
@@ -118,7 +118,7 @@ Public Class SecondaryTests
                End Sub)
     End Sub
 
-    ' R6: the port tests report that the hosts cannot be reached here.
+    ' The port tests report that the hosts cannot be reached here.
     <Fact>
     Public Sub PortTestsReportTheHostsCanNotBeReached()
         Ui.Run(Sub()
@@ -132,7 +132,7 @@ Public Class SecondaryTests
                End Sub)
     End Sub
 
-    ' R2 rule: the working pull compares against backup\fromclient only when it holds a strictly newer file than the review folder.
+    ' The working pull compares against backup\fromclient only when it holds a strictly newer file than the review folder.
     <Fact>
     Public Sub ChooseSyncFolderPrefersAStrictlyNewerFromClientBackup()
         Ui.Run(Sub()
@@ -152,7 +152,7 @@ Public Class SecondaryTests
                End Sub)
     End Sub
 
-    ' R2 rule: a wrong password is reported and leaves the data and the flags waiting.
+    ' A wrong password is reported and leaves the data and the flags waiting.
     <Fact>
     Public Sub RetrieveWithAWrongPasswordReportsItAndKeepsTheFlags()
         Ui.Run(Sub()
@@ -167,7 +167,7 @@ Public Class SecondaryTests
                End Sub)
     End Sub
 
-    ' R2, R3, R5 rule: while a transfer runs, Retrieve, Send, Send Log and Reconfigure are refused; while Send Log runs, Retrieve is.
+    ' While a transfer runs, Retrieve, Send, Send Log and Reconfigure are refused; while Send Log runs, Retrieve is.
     <Fact>
     Public Sub ButtonsAndReconfigureAreRefusedWhileATransferRuns()
         Ui.Run(Sub()

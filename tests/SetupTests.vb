@@ -21,7 +21,7 @@ Public Class SetupTests
         Return File.ReadAllLines(Path.Combine(AppDir, name))
     End Function
 
-    ' J1: Make Subfolder, Use Users Folder, empty ID refused, Cancel; Save writes clremote.cfg and restarts into mainFormClient.
+    ' Make Subfolder, Use Users Folder, empty ID refused, Cancel; Save writes clremote.cfg and restarts into mainFormClient.
     <Fact>
     Public Sub ClientSetupRefusesAnEmptyIdAndSaveRestartsIntoTheMainForm()
         Ui.Run(Sub()
@@ -45,7 +45,7 @@ Public Class SetupTests
                End Sub)
     End Sub
 
-    ' J2: Cancel closes; Save writes acremote.cfg, makes backup, review and work and restarts into mainFormFirm.
+    ' Cancel closes; Save writes acremote.cfg, makes backup, review and work and restarts into mainFormFirm.
     <Fact>
     Public Sub FirmSetupSaveMakesTheFoldersAndRestartsIntoTheMainForm()
         Ui.Run(Sub()
@@ -60,7 +60,7 @@ Public Class SetupTests
                End Sub)
     End Sub
 
-    ' J3: empty ID refused, Cancel closes; Save writes bzremote.cfg and restarts into mainFormRemote.
+    ' Empty ID refused, Cancel closes; Save writes bzremote.cfg and restarts into mainFormRemote.
     <Fact>
     Public Sub SecondarySetupRefusesAnEmptyIdAndSaveRestartsIntoTheMainForm()
         Ui.Run(Sub()
@@ -77,7 +77,7 @@ Public Class SetupTests
                End Sub)
     End Sub
 
-    ' J1-J3 rule: Reconfigure on a config whose port is not listed selects the first port, so Save has one to write.
+    ' Reconfigure on a config whose port is not listed selects the first port, so Save has one to write.
     <Fact>
     Public Sub ReconfigureSelectsTheFirstPortWhenTheSavedOneIsNotListed()
         Ui.Run(Sub()

@@ -1,7 +1,7 @@
 Public Class StartTests
     Inherits ToolTest
 
-    ' J0: each tool opens its main form from its config file, and its setup form without one.
+    ' Each tool opens its main form from its config file, and its setup form without one.
     <Fact>
     Public Sub EachToolOpensItsMainFormWithAConfigAndItsSetupFormWithout()
         Ui.Run(Sub()
